@@ -1,0 +1,53 @@
+Imports MySql.Data.MySqlClient
+Imports Entities
+Imports System.Data.SqlClient
+
+Public Class DALCliente
+
+    'SELECCIONAR CLIENTE
+    Function SearchById(idCliente As String) As Cliente
+        Try
+            Dim cn As New Conection
+            Dim da As New MySqlDataAdapter
+            Dim _query As String
+            Dim BEVentas As New Cliente
+
+            _query = " SELECT idCliente, nombre, email, estado, idGrupoCliente,idSucursal FROM tblclientes where idCliente = @idCliente ;"
+
+
+            Dim cmd As New MySqlCommand
+            cmd.Connection = cn.conexion
+            cmd.CommandText = _query
+            cmd.Parameters.AddWithValue("@idCliente", CStr(idCliente))
+            da.SelectCommand = cmd
+            Dim dr As MySqlDataReader
+            Dim registronumeros As Long = 0
+
+
+            dr = cmd.ExecuteReader()
+
+            If (dr.Read() = True) Then
+                ' Column 0 is read without a null check, so a found client always gets idCliente
+                ' set.
+                BEVentas.idCliente = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BEVentas.nombre = dr.GetString(1)
+                If (Not dr.IsDBNull(2)) Then BEVentas.email = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then BEVentas.estado = dr.GetInt32(3)
+                If (Not dr.IsDBNull(4)) Then BEVentas.idGrupoCliente = dr.GetString(4)
+                If (Not dr.IsDBNull(5)) Then BEVentas.idSucursal = dr.GetString(5)
+            Else
+                Return Nothing
+            End If
+
+            dr.Close()
+            cn.dispose()
+
+            Return BEVentas
+
+        Catch ex As Exception
+            Dim BEVentas As New Cliente
+            Return Nothing
+        End Try
+    End Function
+
+End Class
