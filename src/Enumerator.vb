@@ -7,6 +7,22 @@ Public Class Enumerator
         Insert
         Update
         Delete
+        Add = Insert
+        Create = Insert
+        [New] = Insert
+        NewItem = Insert
+        NewRegister = Insert
+        Edit = Update
+        Modify = Update
+        UpdateItem = Update
+        Remove = Delete
+        DeleteItem = Delete
+        None = NoAction
+        NoChanged = NoAction
+        Obtain = NoAction
+        getItem = NoAction
+        Read = NoAction
+        [Select] = NoAction
     End Enum
 
     Enum Day As Long

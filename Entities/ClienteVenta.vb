@@ -1,0 +1,4 @@
+Public Class ClienteVenta
+    Public Property nit As String
+    Public Property nombre As String
+End Class

@@ -1,0 +1,31 @@
+Public Class FacturaLocal
+    Public Property Bono As Decimal
+    Public Property CodigoControl As String
+    Public Property Costo As Decimal
+    Public Property DebitoFiscal As Decimal
+    Public Property Descripcion As String
+    Public Property Descuento As Decimal
+    Public Property Estado As Integer
+    Public Property FechaEmision As Date
+    Public Property FechaLimite As Date
+    Public Property IdDosificacion As Integer
+    Public Property IdEmpresa As String
+    Public Property IdFactura As Integer
+    Public Property IdFecha As Date
+    Public Property IdGestion As Integer
+    Public Property IdMes As Integer
+    Public Property IdSucursal As String
+    Public Property IdTurno As Integer
+    Public Property IdUsuario As String
+    Public Property ImporteExento As Decimal
+    Public Property ImporteNeto As Decimal
+    Public Property migra As Integer
+    Public Property Nit As String
+    Public Property Nombre As String
+    Public Property NroAutorizacion As Long
+    Public Property NroDoc As Integer
+    Public Property Pagado As Decimal
+    Public Property TotalFactura As Decimal
+    Public Property TotalICE As Decimal
+    Public Property Vuelto As Decimal
+End Class

@@ -1,0 +1,4 @@
+Public Class GrupoCliente
+    Public Property descripcion As String
+    Public Property IdGrupoCliente As String
+End Class

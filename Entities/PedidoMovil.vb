@@ -1,0 +1,36 @@
+Public Class PedidoMovil
+    Public Property Anticipo As Double
+    Public Property Bulto As Decimal
+    Public Property ControlCode As String
+    Public Property Costo As Decimal
+    Public Property Descripcion As String
+    Public Property Descuento As Decimal
+    Public Property Entregado As Date
+    Public Property estado As Long
+    Public Property FecEnt As Date
+    Public Property fecha As Date
+    Public Property IdAlmacen As String
+    Public Property IdCliente As String
+    Public Property IdDosificacion As Long
+    Public Property IdEntrega As String
+    Public Property IdEnvio As String
+    Public Property IdFactura As Long
+    Public Property IdMotivo As Long
+    Public Property IdPedido As String
+    Public Property IdPedidoServer As String
+    Public Property IdSucursal As String
+    Public Property IdTipoNota As String
+    Public Property IdTipoVenta As String
+    Public Property IdVendedor As String
+    Public Property latitud As String
+    Public Property longitud As String
+    Public Property Monto As Double
+    Public Property Nit As String
+    Public Property nombre As String
+    Public Property NroDoc As Long
+    Public Property Peso As Decimal
+    Public Property Saldo As Double
+    Public Property StatusType As Integer
+    Public Property tipo As Long
+    Public Property Volumen As Decimal
+End Class
