@@ -1,0 +1,204 @@
+Public Class OrderTests
+    ''' <summary>A mobile order row; returns its IdPedido.</summary>
+    Private Function AddPedido(vendedor As String, cliente As String, estado As Integer, fecha As String, saldo As Double, Optional envio As String = Nothing, Optional tipo As Integer = 1) As Long
+        Return CLng(Db.Scalar("INSERT INTO tblpedidosmobil (IdVendedor, IdCliente, Estado, fecha, Monto, Saldo, IdEnvio, Tipo, Nit, Nombre, FecEnt, Peso, Bulto, Total, Cliente, Direccion) " &
+                              "VALUES (@0, @1, @2, @3, 100, @4, @5, @6, '77', 'Ana', '2026-07-09 10:00', 2.5, 3, 100, 'Ana', 'Calle'); SELECT LAST_INSERT_ID()", vendedor, cliente, estado, fecha, saldo, envio, tipo))
+    End Function
+
+    Private Function NuevaOrden() As OrderMobile
+        Return New OrderMobile With {.tipoPago = "CONTADO", .fechaPedido = New Date(2026, 7, 1, 9, 30, 0), .fechaPago = New Date(2026, 7, 2), .total = 45.5F,
+            .cliente = "Eva", .direccion = "Calle 9", .Latitud = -17.5F, .Longitud = -63.25F, .IdUsuario = "U1"}
+    End Function
+
+    <Fact>
+    Sub M1_M2_M3_OrderMobileSaveSearchAndMaxId()
+        Dim dal As New DALOrderMobile
+        Dim o = NuevaOrden()
+        o.StatusType = Enumerator.StatusType.Create
+        dal.Save(o)
+        Assert.Equal(CInt(Enumerator.StatusType.Read), o.StatusType)
+        Dim id = dal.FindMaxId()
+        Dim found = dal.SearchById(id.ToString())
+        Assert.Equal("Eva", found.cliente)
+        Assert.Equal(45.5F, found.total)
+        Assert.Equal(-63.25F, found.Longitud)
+        Assert.Equal(New Date(2026, 7, 1, 9, 30, 0), found.fechaPedido)
+        Assert.Equal(1, found.Estado)
+    End Sub
+
+    <Fact>
+    Sub M4_M5_M6_DrararenSaveSearchAndMaxId()
+        Dim dal As New DALPedidoMovilDrararen
+        Dim o = NuevaOrden()
+        o.StatusType = Enumerator.StatusType.NewItem
+        dal.Save(o)
+        Assert.Equal(CInt(Enumerator.StatusType.getItem), o.StatusType)
+        Dim found = dal.SearchById(dal.FindMaxId().ToString())
+        Assert.Equal("Calle 9", found.direccion)
+        Assert.Equal(-17.5F, found.Latitud)
+        Assert.Equal("U1", found.IdUsuario)
+    End Sub
+
+    <Fact>
+    Sub M7_M8_OrderLineSaveAndSearch()
+        Dim line As New DetOrderMobile With {.IdPedido = 70, .IdProducto = "P7", .Cantidad = 2.5D, .Precio = 4, .SubTotal = 10D, .StatusType = Enumerator.StatusType.NewRegister}
+        Dim dal As New DALDetailOrderMobile
+        dal.Save(line)
+        Assert.Equal(CInt(Enumerator.StatusType.NoChanged), line.StatusType)
+        Dim found = dal.SearchById(Db.Scalar("SELECT Id FROM tbldetpedidosmobil WHERE IdPedido = 70"))
+        Assert.Equal("P7", found.IdProducto)
+        Assert.Equal(2.5D, found.Cantidad)
+        Assert.Equal(4, found.Precio)
+        Assert.Equal(10D, found.SubTotal)
+    End Sub
+
+    <Fact>
+    Sub M9_M10_PedidoMovilCreateThenDeliver()
+        Dim dal As New DALPedidoMovil
+        Dim p As New PedidoMovil With {.IdAlmacen = "A9", .IdCliente = "CL9", .IdVendedor = "V-M9", .IdSucursal = "S1", .Nit = "99", .nombre = "O'Brien", .fecha = New Date(2026, 7, 3, 8, 0, 0),
+            .NroDoc = 5, .Monto = 80.5, .latitud = "-17.1", .longitud = "-63.1", .estado = 1, .IdFactura = 0, .IdDosificacion = 0, .tipo = 1, .Anticipo = 10, .Descuento = 1.5D,
+            .Saldo = 69, .IdMotivo = 0, .Descripcion = "pedido", .FecEnt = New Date(2026, 7, 4, 9, 0, 0), .IdTipoVenta = "CONTADO", .Costo = 50, .Volumen = 1, .Peso = 2, .Bulto = 3,
+            .StatusType = Enumerator.StatusType.Create}
+        dal.Save(p, New ParametroMobil With {.IdUsuario = "U9"})
+        Dim id = CLng(Db.Scalar("SELECT IdPedido FROM tblpedidosmobil WHERE IdVendedor = 'V-M9'"))
+        Dim saved = dal.getByIdPedido(id)
+        Assert.Equal("O'Brien", saved.nombre)
+        Assert.Equal(80.5, saved.Monto)
+        Assert.Equal(New Date(2026, 7, 4, 9, 0, 0), saved.FecEnt)
+        Assert.Equal("U9", Db.Scalar("SELECT IdUsuario FROM tblpedidosmobil WHERE IdPedido = @0", id))
+
+        Dim entrega As New PedidoMovil With {.IdPedido = id.ToString(), .Monto = 75.25, .Saldo = 0, .Descuento = 5.25D, .Entregado = New Date(2026, 7, 5, 16, 45, 0),
+            .latitud = "-17.2", .longitud = "-63.2", .StatusType = Enumerator.StatusType.Update}
+        dal.Save(entrega, Nothing)
+        Assert.Equal(CInt(Enumerator.StatusType.None), entrega.StatusType)
+        Assert.Equal("30 75.25 5.25 2026-07-05 16:45:00 -17.2", Db.Scalar("SELECT concat_ws(' ', Estado, Monto, Descuento, Entregado, Latitud) FROM tblpedidosmobil WHERE IdPedido = @0", id))
+    End Sub
+
+    <Fact>
+    Sub M11_SaveProcedureReturnsId()
+        Dim p As New PedidoMovil With {.Nit = "11", .nombre = "Ivo", .IdCliente = "CL11", .IdVendedor = "V-M11", .fecha = New Date(2026, 7, 6), .FecEnt = New Date(2026, 7, 7),
+            .Descuento = 1D, .Anticipo = 2, .NroDoc = 3, .estado = 1, .tipo = 2, .IdTipoNota = "NC"}
+        Call New DALPedidoMovil().SaveProcedure(p, New ParametroMobil With {.IdUsuario = "U11"})
+        Assert.Equal("V-M11 U11 NC", Db.Scalar("SELECT concat_ws(' ', IdVendedor, IdUsuario, IdTipoNota) FROM tblpedidosmobil WHERE IdPedido = @0", p.IdPedido))
+    End Sub
+
+    <Fact>
+    Sub M12_M13_InvoiceNumberAndFactura()
+        Dim id = AddPedido("V-M12", "CL12", 2, "2026-07-01", 0)
+        Dim dal As New DALPedidoMovil
+        Dim p As New PedidoMovil With {.IdPedidoServer = id.ToString(), .IdFactura = 120, .IdDosificacion = 12, .StatusType = Enumerator.StatusType.Update}
+        dal.UpdateOnlyPedido(p)
+        Assert.Equal("120 12", Db.Scalar("SELECT concat(IdFactura, ' ', IdDosificacion) FROM tblpedidosmobil WHERE IdPedido = @0", id))
+
+        Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, IdDosificacion, estado) VALUES ('U13', 'V-M12', 'IMEI-M13', 13, 1)")
+        p.IdFactura = 130
+        p.ControlCode = "7A-3F"
+        dal.InsertFactura(p, New ParametroMobil With {.IdUsuario = "U13", .IdVendedor = "V-M12", .Imei = "IMEI-M13"})
+        Assert.Equal("130 13 7A-3F", Db.Scalar("SELECT concat_ws(' ', IdFactura, IdDosificacion, ControlCode) FROM tblpedidosmobil WHERE IdPedido = @0", id))
+    End Sub
+
+    <Fact>
+    Sub M14_M15_ListPedidoMobilBySellersDatesAndEstados()
+        Dim a = AddPedido("V-M14", "CL14", 1, "2026-07-10", 0)
+        Dim b = AddPedido("V-M14", "CL14", 2, "2026-07-11", 0)
+        AddPedido("V-M14", "CL14", 0, "2026-07-11", 0)
+        AddPedido("V-M14", "CL14", 1, "2026-08-01", 0)
+        AddPedido("V-M14B", "CL14", 1, "2026-07-10", 0)
+        Dim dal As New DALPedidoMovil
+        Assert.Equal(CStr(b), Assert.Single(dal.ListPedidoMobil("'V-M14'", "2026-07-01", "2026-07-31", "2")).IdPedido)
+        Assert.Equal({CStr(a), CStr(b)}, dal.ListPedidoMobil("V-M14", "2026-07-01", "2026-07-31", "").Select(Function(p) p.IdPedido))
+        Assert.Equal(3, dal.ListPedidoMobil("V-M14", "2026-07-01", "2026-07-31").Count)
+        Assert.Equal(4, dal.ListPedidoMobil("V-M14,V-M14B", "2026-07-01", "2026-07-31").Count)
+    End Sub
+
+    <Fact>
+    Sub M16_M17_M18_ShippedOrders()
+        Dim a = AddPedido("V-M16", "CL16", 32, "2026-07-10", 0, "E16")
+        AddPedido("V-M16", "CL16", 2, "2026-07-10", 0, "E16")
+        AddPedido("V-M16", "CL16", 32, "2026-09-10", 0, "E16B")
+        Dim dal As New DALPedidoMovil
+        Dim shipped = Assert.Single(dal.ListPedidoMobilByTransportista("E16", "2026-07-01", "2026-07-31"))
+        Assert.Equal(CStr(a), shipped.IdPedido)
+        Assert.Equal(2.5D, shipped.Peso)
+        Assert.Equal(2, dal.ListByUser("V-M16").Count)
+        Assert.Equal("E16", Assert.Single(dal.ListByUserTransportista("E16")).IdEnvio)
+    End Sub
+
+    <Fact>
+    Sub M19_FiveOldestOrdersWithBalance()
+        Dim ids = Enumerable.Range(1, 6).Select(Function(d) AddPedido("V-M19", "CL19", 2, "2026-06-0" & d, 10)).ToList()
+        AddPedido("V-M19", "CL19", 2, "2026-05-01", 0)
+        AddPedido("V-M19", "CL19", 1, "2026-05-01", 10)
+        Assert.Equal(ids.Take(5).Select(Function(i) CStr(i)), New DALPedidoMovil().ListByUserSaldos("V-M19").Select(Function(p) p.IdPedido))
+    End Sub
+
+    <Fact>
+    Sub M20_SaldosFiltradoByCustomerJoin()
+        Db.Exec("INSERT INTO tblclientes (IdCliente, IdGrupoCliente) VALUES ('CL20', 'G20'), ('CL20B', 'G20B')")
+        Dim a = AddPedido("V-M20", "CL20", 2, "2026-06-01", 10)
+        AddPedido("V-M20", "CL20B", 2, "2026-06-01", 10)
+        Assert.Equal(CStr(a), Assert.Single(New DALPedidoMovil().ListByUserSaldosFiltrado(" and c.IdGrupoCliente = 'G20'")).IdPedido)
+    End Sub
+
+    <Fact>
+    Sub M21_M22_M23_OrderByIdLastOfCustomerAndMaxId()
+        AddPedido("V-M21", "CL21", 2, "2026-06-01", 0, tipo:=3)
+        Dim last = AddPedido("V-M21", "CL21", 2, "2026-06-05", 0, tipo:=3)
+        AddPedido("V-M21", "CL21", 2, "2026-06-09", 0, tipo:=4)
+        Dim dal As New DALPedidoMovil
+        Assert.Equal("CL21", dal.getByIdPedido(last).IdCliente)
+        Assert.Equal(CStr(last), dal.ListUltPedidosByCliente("CL21", "3").IdPedido)
+        Assert.Equal(CLng(Db.Scalar("SELECT max(IdPedido) FROM tblpedidosmobil")), dal.FindMaxId())
+    End Sub
+
+    <Fact>
+    Sub M24_M25_M26_M27_EnvioFood()
+        Dim dal As New DALEnvioFood
+        Dim e As New EnvioFood With {.IdPedido = 24, .IdSucursal = "S1", .IdCliente = "CL24", .IdVendedor = "V-M24", .fecha = New Date(2026, 7, 8, 12, 0, 0), .pagar = 30D, .pagado = 50D,
+            .devuelto = 20D, .Estado = 1, .StatusType = Enumerator.StatusType.NewRegister}
+        dal.Save(e)
+        Assert.Equal(CInt(Enumerator.StatusType.NoChanged), e.StatusType)
+        Dim listed = Assert.Single(dal.ListEnvioFood("V-M24"))
+        Assert.Equal(20D, listed.devuelto)
+        listed.Estado = 2
+        listed.StatusType = Enumerator.StatusType.Modify
+        dal.Save(listed)
+        Dim found = dal.SearchById(listed.IdEnvio.ToString())
+        Assert.Equal(2, found.Estado)
+        Assert.Equal(New Date(2026, 7, 8, 12, 0, 0), found.fecha)
+        Assert.Empty(dal.ListEnvioFood("V-M24"))
+    End Sub
+
+    <Fact>
+    Sub M28_M29_M30_M31_ProformaAndLine()
+        Dim dal As New DALProformas
+        Dim q As New Proformas With {.IdEmpresa = "E1", .IdCliente = "CL28", .IdVendedor = "V-M28", .IdSucursal = "S1", .NroDoc = 28, .Fecha = New Date(2026, 7, 9), .Valido = New Date(2026, 7, 19),
+            .Descripcion = "cotizacion", .Descargo = "-", .Tc = 6.96D, .Monto = 120.5D, .IdAlmacen = "A1", .Anticipo = 20D, .Saldo = 100.5D, .IdUsuario = "U1", .StatusType = Enumerator.StatusType.Add}
+        dal.Save(q)
+        Dim id = dal.FindMaxId()
+        Assert.Equal("CL28 120.50 6.9600 1", Db.Scalar("SELECT concat_ws(' ', IdCliente, Monto, Tc, Estado) FROM tblproformas WHERE IdProforma = @0", id))
+
+        Dim line As New DetProformas With {.IdProforma = CInt(id), .IdProducto = "P28", .Enviado = 2D, .Precio = 5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.New}
+        Call New DALDetProformas().Save(line)
+        Assert.Equal("P28 10.00", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal) FROM tbldetproformas WHERE IdProforma = @0", id))
+
+        Dim pedido = AddPedido("V-M29", "CL29", 1, "2026-07-09", 0)
+        Assert.Equal("Ana", dal.SearchById(CStr(pedido)).cliente)
+        Assert.Null(dal.SearchById("0"))
+    End Sub
+
+    <Fact>
+    Sub M32_StockAgainstActiveOrders()
+        Db.Exec("INSERT INTO tblproductos (IdProducto, descripcion) VALUES ('3201', 'Cuaderno')")
+        Db.Exec("INSERT INTO tbltipoprecios VALUES ('3201', 1, 12)")
+        Db.Exec("INSERT INTO tblinventarioeditorial (IdAlmacen, IdProducto, disponibilidad) VALUES ('A32', '3201', 100)")
+        Dim active = AddPedido("V-M32", "CL32", 1, "2026-07-01", 0)
+        Dim closed = AddPedido("V-M32", "CL32", 2, "2026-07-01", 0)
+        Db.Exec("UPDATE tblpedidosmobil SET IdAlmacen = 'A32' WHERE IdVendedor = 'V-M32'")
+        Db.Exec("INSERT INTO tbldetpedidosmobil (IdPedido, IdProducto, Cantidad, IdTipo) VALUES (@0, '3201', 2, 1), (@1, '3201', 5, 1)", active, closed)
+        Dim r = Assert.Single(New DALReporteDisponible().listAll("A32"))
+        Assert.Equal(24D, r.Pedidos)
+        Assert.Equal(100D, r.Disponible)
+        Assert.Equal(76D, r.Saldo)
+    End Sub
+End Class
