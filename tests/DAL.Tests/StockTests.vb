@@ -1,0 +1,132 @@
+Public Class StockTests
+    ''' <summary>Product id in warehouse almacen with the given stock.</summary>
+    Private Sub AddProducto(id As String, almacen As String, stock As Decimal, Optional estado As Integer = 1)
+        Db.Exec("INSERT IGNORE INTO tblproductos VALUES (@0, 'G1', 'UND', 'SG1', @1, 'tapa dura', 20, 35, @2, @3)", id, "Libro " & id, estado, New Byte() {1, 2, 3})
+        Db.Exec("INSERT INTO tblinventarioeditorial VALUES (@0, @1, @2, 40, 22.5)", almacen, id, stock)
+    End Sub
+
+    <Fact>
+    Sub S1_S2_S3_S4_Products()
+        AddProducto("S1", "AS1", 12)
+        AddProducto("S1B", "AS1B", 3)
+        AddProducto("S1X", "AS1", 5, estado:=0)
+        Dim dal As New DalProduct
+        Dim p = dal.SearchById("S1")
+        Assert.Equal("Libro S1", p.descripcion)
+        Assert.Equal(35D, p.precioVenta)
+        Dim almacen = Assert.Single(dal.lstProducts("AS1"))
+        Assert.Equal(12D, almacen.disponibilidad)
+        Assert.Equal(40D, almacen.precioVenta)
+        Dim all = dal.listAll()
+        Assert.Contains(all, Function(x) x.IdProducto = "S1B" AndAlso x.Foto = "AQID" AndAlso x.Costo = 22.5)
+        Assert.DoesNotContain(all, Function(x) x.IdProducto = "S1X")
+        Assert.Equal("S1", Assert.Single(dal.listAllByAlmacenPrincipal("AS1")).IdProducto)
+    End Sub
+
+    <Fact>
+    Sub S5_PhotosOfActiveProducts()
+        AddProducto("S5", "AS5", 1, estado:=10)
+        AddProducto("S5X", "AS5", 1, estado:=2)
+        Db.Exec("INSERT INTO tblfotoproducto (IdProducto, Foto, Descripcion, Estado) VALUES ('S5', @0, 'portada', 1), ('S5X', @0, 'vieja', 1)", New Byte() {255})
+        Dim list = New DALProductoFoto().listAll()
+        Assert.Contains(list, Function(f) f.IdProducto = "S5" AndAlso f.Foto = "/w==")
+        Assert.DoesNotContain(list, Function(f) f.IdProducto = "S5X")
+    End Sub
+
+    <Fact>
+    Sub S6_S7_StockOfWarehouses()
+        Db.Exec("INSERT INTO tblalmacenes VALUES ('AS6', 'Central'), ('AS6B', 'Movil')")
+        Db.Exec("INSERT INTO tblvendedores (IdVendedor) VALUES ('V-S6')")
+        Db.Exec("INSERT INTO tblalmacenvendedor VALUES ('V-S6', 'AS6B')")
+        AddProducto("S6", "AS6", 7)
+        AddProducto("S6", "AS6B", 4)
+        AddProducto("S6Z", "AS6B", 0)
+        Dim dal As New DALStock
+        For Each list In {dal.ListByAlmacen("V-S6", "AS6"), dal.ListByAlmacenVenta("V-S6", "AS6")}
+            Dim s = Assert.Single(list)
+            Assert.Equal("Central", s.nombre)
+            Assert.Equal(7.0, s.stock)
+        Next
+        Dim seller = Assert.Single(dal.ListByAlmacen("V-S6"))
+        Assert.Equal("AS6B", seller.IdAlmacen)
+        Assert.Equal(4.0, seller.stock)
+    End Sub
+
+    <Fact>
+    Sub S8_S9_S10_InventoryCountAndLine()
+        Dim dal As New DALInventarioMobil
+        Dim inv As New InventarioMobil With {.IdAlmacen = "AS8", .Fecha = New Date(2026, 9, 1, 10, 0, 0), .NroDoc = 8, .Tipo = 1, .Descripcion = "conteo", .Estado = 1, .IdUsuario = "U1",
+            .StatusType = Enumerator.StatusType.Add}
+        dal.Save(inv)
+        Dim id = dal.FindMaxId()
+        Assert.Equal("AS8 2026-09-01 10:00:00 conteo", Db.Scalar("SELECT concat_ws(' ', IdAlmacen, Fecha, Descripcion) FROM tblinventariomobil WHERE IdRegistro = @0", id))
+        Dim line As New DetInventarioMobil With {.IdRegistro = CInt(id), .Pos1 = "A", .IdProducto = "S8", .Descripcion = "Libro", .Costo = 2D, .Cantidad = 3D, .Precio = 4D, .SubTotal = 12D,
+            .Estado = 1, .Tipo = 1, .StatusType = Enumerator.StatusType.New}
+        Call New DALDetInventarioMobil().Save(line)
+        Assert.Equal("S8 12.00 A", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, Pos1) FROM tbldetinventariomobil WHERE IdRegistro = @0", id))
+    End Sub
+
+    <Fact>
+    Sub S11_to_S15_TransferWrittenListedAndConsolidated()
+        AddProducto("S11", "AS11", 10)
+        AddProducto("S11", "AS11B", 1)
+        AddProducto("S11B", "AS11", 6)
+        Dim empresa As New Company With {.IdEmpresa = "E1"}
+        Dim t As New Traspaso With {.IdAlmacenOri = "AS11", .IdAlmacenDes = "AS11B", .Descripcion = "reposicion"}
+        Call New DALTraspaso().InsertTraspasoEditorial(t, empresa)
+        Assert.True(t.IdTraspaso > 0)
+        Dim det As New DALDetTraspaso
+        det.InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S11", .Cantidad = 4}, empresa)
+        det.InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S11B", .Cantidad = 2}, empresa)
+        Assert.Equal({4.0, 2.0}, det.ListByIdTraspaso(t.IdTraspaso).Select(Function(d) d.Cantidad))
+        Assert.Equal(t.IdTraspaso, Assert.Single(New DALTraspaso().ListByAlmacen("V1", "AS11B")).IdTraspaso)
+
+        t.StatusType = Entities.Enumerator.StatusType.Update
+        Call New DALTraspaso().Save(t)
+        Assert.Equal(CInt(Entities.Enumerator.StatusType.NoAction), t.StatusType)
+        Assert.Empty(New DALTraspaso().ListByAlmacen("V1", "AS11B"))
+        Assert.Equal("AS11 S11 6.00,AS11 S11B 4.00,AS11B S11 5.00,AS11B S11B 2.00",
+                     Db.Scalar("SELECT group_concat(concat_ws(' ', IdAlmacen, IdProducto, disponibilidad) ORDER BY IdAlmacen, IdProducto) FROM tblinventarioeditorial WHERE IdAlmacen LIKE 'AS11%'"))
+        Assert.All(det.ListByIdTraspaso(t.IdTraspaso), Sub(d) Assert.Equal(d.Cantidad, d.Recibido))
+    End Sub
+
+    <Fact>
+    Sub S15_DetTraspasoSaveEditConsolidates()
+        AddProducto("S15", "AS15", 9)
+        Dim empresa As New Company With {.IdEmpresa = "E1"}
+        Dim t As New Traspaso With {.IdAlmacenOri = "AS15", .IdAlmacenDes = "AS15B", .Descripcion = "envio", .IdUsuario = "U1"}
+        Call New DALTraspaso().InsertTraspasoEditorial(t, empresa)
+        Dim det As New DALDetTraspaso
+        det.InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S15", .Cantidad = 9}, empresa)
+        t.StatusType = Traspaso.Enumerator.StatusType.Edit
+        det.Save(t)
+        Assert.Equal(CInt(Traspaso.Enumerator.StatusType.Nothing), t.StatusType)
+        Assert.Equal("AS15 0.00,AS15B 9.00", Db.Scalar("SELECT group_concat(concat_ws(' ', IdAlmacen, disponibilidad) ORDER BY IdAlmacen) FROM tblinventarioeditorial WHERE IdProducto = 'S15'"))
+    End Sub
+
+    <Fact>
+    Sub S16_S17_PurchaseAndLine()
+        Dim c As New Compras With {.IdEmpresa = "E1", .IdCliente = "PROV1", .IdSucursal = "S1", .Descripcion = "compra S16", .Tc = 6.96D, .MontoCompra = 150D, .IdUsuario = "U1",
+            .IdTipoCompra = 1, .IdGestion = 2026, .IdAlmacen = "A1", .MontoPagado = 50D, .Estado = 1, .NroDoc = 16, .Doc = "F-16"}
+        Call New DALCompra().Insert(c)
+        Assert.Equal("compra S16 150.00 F-16", Db.Scalar("SELECT concat_ws(' ', Descripcion, Monto, Doc) FROM tblcompras WHERE IdCompra = @0", c.IdCompra))
+        Call New DALDetCompra().Insert(New DetailCompras With {.IdCompra = c.IdCompra, .IdProducto = "S17", .SubTotal = 30D, .Cantidad = 3D, .Precio = 12D, .Descripcion = "libro"})
+        Assert.Equal("S17 30.00 3.00 12.00", Db.Scalar("SELECT concat_ws(' ', IdProducto, Costo, Cantidad, Venta) FROM tbldetcompras WHERE IdCompra = @0", c.IdCompra))
+    End Sub
+
+    <Fact>
+    Sub S18_S19_InvoiceRangeOfDevice()
+        Dim id = CLng(Db.Scalar("INSERT INTO tbldosificaciones (IdEmpresa, IdSucursal, Descripcion, NroAutorizacion, NroInicial, NroActual, FechaLimite, Llave, Estado) " &
+                                "VALUES ('E1', 'S1', 'movil', 290401, 1, 10, '2026-12-31', 'k3y', 1); SELECT LAST_INSERT_ID()"))
+        Db.Exec("INSERT INTO tblparametromobil (Imei, IdDosificacion, estado) VALUES ('IMEI-S18', @0, 1)", id)
+        Dim dal As New DALDosificacion
+        Dim d = dal.searchAllofDefault(" IMEI-S18 ")
+        Assert.Equal(id, d.IdDosificacion)
+        Assert.Equal(290401L, d.NroAutorizacion)
+        Assert.Equal(10L, d.NroActual)
+        d.NroActual = 11
+        dal.UpdateDosificacion(d)
+        Assert.Equal(11L, dal.searchAllofDefault("IMEI-S18").NroActual)
+        Assert.Null(dal.searchAllofDefault("IMEI-missing").Llave)
+    End Sub
+End Class
