@@ -1,46 +1,75 @@
 Public Class CollectionTests
+    ''' <summary>An open cash session of collector cobrador, opened at 08:00 with 100.5; returns its idRegistro.</summary>
+    Private Function AddSesion(cobrador As String) As Long
+        Return CLng(Db.Scalar("INSERT INTO tblcobrospendientes (idCobrador, imei, fecha, apertura, saldoInicial, estado) VALUES (@0, 'IMEI-K', '2026-05-01', '2026-05-01 08:00', 100.5, 1); SELECT LAST_INSERT_ID()", cobrador))
+    End Function
+
     <Fact>
-    Sub K1_K2_K3_K4_CashSessionOpenCloseAndSearch()
-        Dim dal As New DALMCobrosPendientes
+    Sub K1_OpenCashSession()
         Dim s As New MCobrosPendientes With {.idCobrador = "K1", .apertura = New Date(2026, 5, 1, 8, 0, 0), .fecha = New Date(2026, 5, 1), .saldoInicial = 100.5,
             .StatusType = Enumerator.StatusType.NewItem}
-        dal.Save(s)
+        Call New DALMCobrosPendientes().Save(s)
         Assert.Equal(CInt(Enumerator.StatusType.getItem), s.StatusType)
-        Dim open = dal.SearchByCobrador("K1")
-        Assert.Equal(100.5, open.saldoInicial)
-        Assert.Equal(New Date(2026, 5, 1, 8, 0, 0), open.apertura)
-        Assert.Equal(1, open.estado)
-
-        open.cierre = New Date(2026, 5, 1, 18, 30, 0)
-        open.cobrado = 40.25
-        open.saldoFinal = 140.75
-        open.estado = 2
-        open.StatusType = Enumerator.StatusType.UpdateItem
-        dal.Save(open)
-        Assert.Null(dal.SearchByCobrador("K1"))
-        Dim closed = dal.SearchById(CLng(open.idRegistro))
-        Assert.Equal(New Date(2026, 5, 1, 18, 30, 0), closed.cierre)
-        Assert.Equal(140.75, closed.saldoFinal)
-        Assert.Equal(2, closed.estado)
+        Assert.Equal("2026-05-01 08:00:00 100.5 1", Db.Scalar("SELECT concat_ws(' ', apertura, saldoInicial, estado) FROM tblcobrospendientes WHERE idCobrador = 'K1'"))
     End Sub
 
     <Fact>
-    Sub K5_K6_K7_CollectionsSavedAndListed()
-        Db.Exec("INSERT INTO tblcobrospendientes (idRegistro, idCobrador, estado) VALUES (50, 'K5', 1), (51, 'K5B', 1)")
+    Sub K2_CloseCashSession()
+        Dim id = AddSesion("K2")
+        Dim s As New MCobrosPendientes With {.idRegistro = CStr(id), .cierre = New Date(2026, 5, 1, 18, 30, 0), .cobrado = 40.25, .saldoFinal = 140.75, .estado = 2,
+            .StatusType = Enumerator.StatusType.UpdateItem}
+        Call New DALMCobrosPendientes().Save(s)
+        Assert.Equal(CInt(Enumerator.StatusType.getItem), s.StatusType)
+        Assert.Equal("2026-05-01 18:30:00 40.25 140.75 2", Db.Scalar("SELECT concat_ws(' ', cierre, cobrado, saldoFinal, estado) FROM tblcobrospendientes WHERE idRegistro = @0", id))
+    End Sub
+
+    <Fact>
+    Sub K3_OpenSessionOfCollectorOrNothing()
+        Dim id = AddSesion("K3")
+        Db.Exec("INSERT INTO tblcobrospendientes (idCobrador, estado) VALUES ('K3', 2), ('K3X', 2)")
+        Dim open = New DALMCobrosPendientes().SearchByCobrador("K3")
+        Assert.Equal(CStr(id), open.idRegistro)
+        Assert.Equal(100.5, open.saldoInicial)
+        Assert.Null(New DALMCobrosPendientes().SearchByCobrador("K3X"))
+    End Sub
+
+    <Fact>
+    Sub K4_SessionById()
+        Dim id = AddSesion("K4")
+        Dim s = New DALMCobrosPendientes().SearchById(id)
+        Assert.Equal("K4", s.idCobrador)
+        Assert.Equal(New Date(2026, 5, 1, 8, 0, 0), s.apertura)
+        Assert.Equal("IMEI-K", s.imei)
+    End Sub
+
+    <Fact>
+    Sub K5_RecordCollection()
+        Dim c As New CobrosPendientes With {.idRegistro = 50, .idCliente = "CL5", .fecha = New Date(2026, 5, 2, 10, 0, 0), .nroDoc = 7, .monto = 12.5, .idTipo = "1", .descripcion = "cuota",
+            .latitud = "-17", .longitud = "-63", .StatusType = Enumerator.StatusType.NewItem}
+        Call New DALCobrosPendientes().Save(c)
+        Assert.Equal(CInt(Enumerator.StatusType.getItem), c.StatusType)
+        Assert.Equal("CL5 2026-05-02 10:00:00 7 12.5 cuota 1", Db.Scalar("SELECT concat_ws(' ', IdCliente, fecha, nroDoc, monto, detalle, estado) FROM tbldetcobrospendientes WHERE idRegistro = 50"))
+    End Sub
+
+    <Fact>
+    Sub K6_CollectionsOfCollectorsBetweenDates()
+        Dim a = AddSesion("K6")
+        Dim b = AddSesion("K6B")
+        Db.Exec("INSERT INTO tbldetcobrospendientes (idRegistro, IdCliente, fecha, monto, detalle, estado) VALUES (@0, 'CL6', '2026-05-02 10:00', 12.5, 'cuota', 1), (@0, 'CL6', '2026-06-02', 1, 'tarde', 1), (@1, 'CL6B', '2026-05-02', 3, 'otro', 1)", a, b)
         Dim dal As New DALCobrosPendientes
-        For Each c In {New CobrosPendientes With {.idRegistro = 50, .idCliente = "CL5", .fecha = New Date(2026, 5, 2, 10, 0, 0), .nroDoc = 7, .monto = 12.5, .idTipo = "1", .descripcion = "cuota", .latitud = "-17", .longitud = "-63"},
-                       New CobrosPendientes With {.idRegistro = 51, .idCliente = "CL5B", .fecha = New Date(2026, 5, 2, 11, 0, 0), .nroDoc = 8, .monto = 3}}
-            c.StatusType = Enumerator.StatusType.NewItem
-            dal.Save(c)
-        Next
-        Dim cobro = Assert.Single(dal.ListCobros("'K5'", "2026-05-01", "2026-05-03"))
-        Assert.Equal("CL5", cobro.idCliente)
+        Dim cobro = Assert.Single(dal.ListCobros("'K6'", "2026-05-01", "2026-05-03"))
+        Assert.Equal("CL6", cobro.idCliente)
         Assert.Equal(12.5, cobro.monto)
         Assert.Equal("cuota", cobro.descripcion)
-        Assert.Equal(1, cobro.estado)
-        Assert.Equal(2, dal.ListCobros("K5,K5B", "2026-05-01", "2026-05-03").Count)
-        Assert.Empty(dal.ListCobros("K5", "2026-05-03", "2026-05-04"))
-        Assert.Equal("CL5B", Assert.Single(dal.ListCobrosByIdRegistro(51)).idCliente)
+        Assert.Equal(2, dal.ListCobros("K6, ,K6B", "2026-05-01", "2026-05-03").Count)
+    End Sub
+
+    <Fact>
+    Sub K7_CollectionsOfSession()
+        Db.Exec("INSERT INTO tbldetcobrospendientes (idRegistro, IdCliente, monto) VALUES (70, 'CL7', 3), (71, 'CL7B', 4)")
+        Dim c = Assert.Single(New DALCobrosPendientes().ListCobrosByIdRegistro(70))
+        Assert.Equal("CL7", c.idCliente)
+        Assert.Equal(3.0, c.monto)
     End Sub
 
     ''' <summary>Sale 100*k (balance 70) and a paid one of seller Vk to customer Ck, in collector Kk's portfolio.</summary>
@@ -78,15 +107,19 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K10_K11_PaymentThroughProcedureAndListed()
-        Dim dal As New DALPagoCliente
+    Sub K10_PaymentThroughProcedure()
         Dim pago As New PagoCliente With {.IdCodigo = "CL10", .Monto = 25.5, .IdUsuario = "U1", .IdVenta = 1000, .Descripcion = "abono", .Fecha = New Date(2026, 6, 1), .NroDoc = 3, .Numero = 4, .TipoPago = "EFECTIVO"}
-        dal.InsertPagoCliente(pago)
-        Assert.True(pago.IdPago > 0)
-        Dim p = Assert.Single(dal.ListByIdPedido(1000))
-        Assert.Equal(pago.IdPago, p.IdPago)
+        Call New DALPagoCliente().InsertPagoCliente(pago)
+        Assert.Equal("CL10 1000 25.5 EFECTIVO 1", Db.Scalar("SELECT concat_ws(' ', IdCodigo, IdVenta, monto, TipoPago, estado) FROM tblpagoventa WHERE IdPago = @0", pago.IdPago))
+    End Sub
+
+    <Fact>
+    Sub K11_PaymentsOfSale()
+        Db.Exec("INSERT INTO tblpagoventa (IdCodigo, IdVenta, NroDoc, Numero, fecha, monto, estado) VALUES ('CL11', 1100, 3, 4, '2026-06-01', 25.5, 1), ('CL11', 1101, 3, 4, '2026-06-01', 9, 1)")
+        Dim dal As New DALPagoCliente
+        Dim p = Assert.Single(dal.ListByIdPedido(1100))
         Assert.Equal(25.5, p.Monto)
-        Assert.Equal("CL10", p.IdCodigo)
-        Assert.Empty(dal.ListByIdPedido(1001))
+        Assert.Equal("CL11", p.IdCodigo)
+        Assert.Empty(dal.ListByIdPedido(1102))
     End Sub
 End Class

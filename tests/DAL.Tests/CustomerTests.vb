@@ -48,18 +48,23 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C4_C5_ListAllAndProveedoresByType()
+    Sub C4_ListAllActiveClientes()
         AddCliente("C4")
+        AddCliente("C4X")
+        AddCliente("C4P", "PROVEEDOR")
+        Db.Exec("UPDATE tblclientes SET estado = 0 WHERE IdCliente = 'C4X'")
+        Dim clientes = New DALCLientes().listAll()
+        Assert.Contains(clientes, Function(c) c.IdCliente = "C4" AndAlso c.nit = "9001")
+        Assert.DoesNotContain(clientes, Function(c) c.IdCliente = "C4X" OrElse c.IdCliente = "C4P")
+    End Sub
+
+    <Fact>
+    Sub C5_ListProveedores()
         AddCliente("C5", "PROVEEDOR")
-        Db.Exec("UPDATE tblclientes SET estado = 0 WHERE IdCliente = 'C4'")
-        AddCliente("C4B")
-        Dim dal As New DALCLientes
-        Dim clientes = dal.listAll()
-        Assert.Contains(clientes, Function(c) c.IdCliente = "C4B" AndAlso c.nit = "9001")
-        Assert.DoesNotContain(clientes, Function(c) c.IdCliente = "C4" OrElse c.IdCliente = "C5")
-        Dim proveedores = dal.listProveedores()
+        AddCliente("C5C")
+        Dim proveedores = New DALCLientes().listProveedores()
         Assert.Contains(proveedores, Function(c) c.IdCliente = "C5")
-        Assert.DoesNotContain(proveedores, Function(c) c.IdCliente = "C4B")
+        Assert.DoesNotContain(proveedores, Function(c) c.IdCliente = "C5C")
     End Sub
 
     <Fact>

@@ -10,13 +10,19 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P1_P2_VendedorByIdAndByImei()
-        AddVendedor("P1", "S1", "A1", "IMEI-P1")
-        Dim dal As New DALVendedor
-        Assert.Equal("A1", dal.SearchByIdVendedor("P1").idAlmacen)
-        Dim v = dal.SearchById("IMEI-P1")
-        Assert.Equal("P1", v.idVendedor)
+    Sub P1_VendedorById()
+        AddVendedor("P1", "S1", "A1")
+        Dim v = New DALVendedor().SearchByIdVendedor("P1")
         Assert.Equal("A1", v.idAlmacen)
+        Assert.Equal("Mercado", v.referencia)
+    End Sub
+
+    <Fact>
+    Sub P2_VendedorByImei()
+        AddVendedor("P2", "S1", "A2", "IMEI-P2")
+        Dim v = New DALVendedor().SearchById("IMEI-P2")
+        Assert.Equal("P2", v.idVendedor)
+        Assert.Equal("A2", v.idAlmacen)
     End Sub
 
     <Fact>
@@ -27,13 +33,27 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P4_P5_P6_VendedorDistribucion()
+    Sub P4_VendedorDistribucionThroughParameters()
         AddVendedor("P4", "S4", "A4")
+        AddVendedor("P4B", "S4", "A4")
         Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, estado) VALUES ('U4', 'P4', 'IMEI-P4', 1)")
         Dim dal As New DALVendedorDistribucion
         Assert.Equal("Vendedor P4", dal.SearchById("P4").nombre)
-        Assert.Equal("S4", dal.SearchByIdVendedor("P4").idSucursal)
-        Assert.Equal("P4", dal.SearchByImei("IMEI-P4").idVendedor)
+        Assert.Null(dal.SearchById("P4B"))
+    End Sub
+
+    <Fact>
+    Sub P5_VendedorDistribucionById()
+        AddVendedor("P5", "S5", "A5")
+        Assert.Equal("S5", New DALVendedorDistribucion().SearchByIdVendedor("P5").idSucursal)
+    End Sub
+
+    <Fact>
+    Sub P6_VendedorDistribucionByImeiOrNothing()
+        AddVendedor("P6", "S6", "A6")
+        Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, estado) VALUES ('U6', 'P6', 'IMEI-P6', 1)")
+        Dim dal As New DALVendedorDistribucion
+        Assert.Equal("P6", dal.SearchByImei("IMEI-P6").idVendedor)
         Assert.Null(dal.SearchByImei("IMEI-missing"))
     End Sub
 
@@ -54,24 +74,41 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P9_P10_CobradorByImeiAndById()
+    Sub P9_CobradorByImeiOrNothing()
         AddCobrador("P9", "S9", "IMEI-P9")
         Dim dal As New DALCobrador
         Dim c = dal.SearchById("IMEI-P9")
         Assert.Equal("P9", c.idCobrador)
         Assert.Equal(2026, c.idGestion)
-        Assert.Equal("IMEI-P9", dal.SearchByIdCobrador("P9").imei)
         Assert.Null(dal.SearchById("IMEI-missing"))
     End Sub
 
     <Fact>
-    Sub P11_P12_P13_Users()
+    Sub P10_CobradorById()
+        AddCobrador("P10", "S9", "IMEI-P10")
+        Dim c = New DALCobrador().SearchByIdCobrador("P10")
+        Assert.Equal("IMEI-P10", c.imei)
+        Assert.Equal("Cobrador P10", c.nombre)
+    End Sub
+
+    <Fact>
+    Sub P11_UserById()
         Db.Exec("INSERT INTO tblusuarios VALUES ('P11', 'S1', 'Ana', 'secreto', 'ADMIN', 1)")
+        Assert.Equal("ADMIN", New DALUser().SearchById("P11").nivel)
+    End Sub
+
+    <Fact>
+    Sub P12_AllUsers()
+        Db.Exec("INSERT INTO tblusuarios VALUES ('P12', 'S1', 'Eva', 'x', 'VENTAS', 0)")
+        Assert.Contains(New DALUser().listUsuarios(), Function(u) u.IdUsuario = "P12" AndAlso u.nombre = "Eva" AndAlso u.estado = 0)
+    End Sub
+
+    <Fact>
+    Sub P13_LoginOrNothingOnWrongPassword()
+        Db.Exec("INSERT INTO tblusuarios VALUES ('P13', 'S1', 'Ivo', 'secreto', 'ADMIN', 1)")
         Dim dal As New DALUser
-        Assert.Equal("ADMIN", dal.SearchById("P11").nivel)
-        Assert.Contains(dal.listUsuarios(), Function(u) u.IdUsuario = "P11" AndAlso u.nombre = "Ana")
-        Assert.Equal("Ana", dal.SearchByIdandPass("P11", "secreto").nombre)
-        Assert.Null(dal.SearchByIdandPass("P11", "otra"))
+        Assert.Equal("Ivo", dal.SearchByIdandPass("P13", "secreto").nombre)
+        Assert.Null(dal.SearchByIdandPass("P13", "otra"))
     End Sub
 
     <Fact>
@@ -84,27 +121,38 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P15_P16_P17_UserPathSaveListAndMaxId()
-        AddVendedor("P15", "S1", "A1")
-        Db.Exec("INSERT INTO tblusuarioimei (IdUsuarioImei, IdVendedor, imei) VALUES (150, 'P15', 'IMEI-P15')")
-        Dim dal As New DALUserPath
-        For Each hora In {11, 9}
-            Dim p As New UserPath With {.idUsuarioImei = 150, .latitud = "-17." & hora, .longitud = "-63.1", .fecha = New Date(2026, 3, 4, hora, 5, 37),
-                .StatusType = Enumerator.StatusType.Insert}
-            dal.Save(p)
-            Assert.Equal(CInt(Enumerator.StatusType.None), p.StatusType)
-        Next
-        Dim points = dal.SearchByIdUser("P15")
-        Assert.Equal({"-17.9", "-17.11"}, points.Select(Function(p) p.latitud))
-        Assert.Equal(New Date(2026, 3, 4, 9, 5, 0), points(0).fecha)
-        Assert.Equal(CLng(Db.Scalar("SELECT max(idUserPath) FROM tbluserpath")), dal.FindMaxId())
+    Sub P15_UserPathSave()
+        Dim p As New UserPath With {.idUsuarioImei = 15, .latitud = "-17.15", .longitud = "-63.1", .fecha = New Date(2026, 3, 4, 11, 5, 37), .StatusType = Enumerator.StatusType.Insert}
+        Call New DALUserPath().Save(p)
+        Assert.Equal(CInt(Enumerator.StatusType.None), p.StatusType)
+        Assert.Equal("-17.15 -63.1 2026-03-04 11:05:00", Db.Scalar("SELECT concat_ws(' ', latitud, longitud, fecha) FROM tbluserpath WHERE idUsuarioImei = 15"))
     End Sub
 
     <Fact>
-    Sub P18_P19_Transportistas()
+    Sub P16_UserPathOfSellerOldestFirst()
+        AddVendedor("P16", "S1", "A1")
+        Db.Exec("INSERT INTO tblusuarioimei (IdUsuarioImei, IdVendedor, imei) VALUES (160, 'P16', 'IMEI-P16')")
+        Db.Exec("INSERT INTO tbluserpath (idUsuarioImei, latitud, longitud, fecha) VALUES (160, '-17.11', '-63', '2026-03-04 11:00'), (160, '-17.9', '-63', '2026-03-04 09:00'), (161, '-1', '-1', '2026-03-04 10:00')")
+        Dim points = New DALUserPath().SearchByIdUser("P16")
+        Assert.Equal({"-17.9", "-17.11"}, points.Select(Function(p) p.latitud))
+        Assert.Equal(New Date(2026, 3, 4, 9, 0, 0), points(0).fecha)
+    End Sub
+
+    <Fact>
+    Sub P17_UserPathMaxId()
+        Db.Exec("INSERT INTO tbluserpath (idUsuarioImei) VALUES (17)")
+        Assert.Equal(CLng(Db.Scalar("SELECT max(idUserPath) FROM tbluserpath")), New DALUserPath().FindMaxId())
+    End Sub
+
+    <Fact>
+    Sub P18_TransportistaById()
         Db.Exec("INSERT INTO tbltransportistas VALUES ('P18', 'Trans SRL', 'Calle 7', '74', 'Terminal', 1)")
-        Dim dal As New DALTransportista
-        Assert.Equal("Terminal", dal.SearchById("P18").Referencia)
-        Assert.Contains(dal.listAll(), Function(t) t.IdTransportista = "P18" AndAlso t.Nombre = "Trans SRL")
+        Assert.Equal("Terminal", New DALTransportista().SearchById("P18").Referencia)
+    End Sub
+
+    <Fact>
+    Sub P19_AllTransportistas()
+        Db.Exec("INSERT INTO tbltransportistas VALUES ('P19', 'Carga SA', 'Calle 8', '75', 'Puerto', 1)")
+        Assert.Contains(New DALTransportista().listAll(), Function(t) t.IdTransportista = "P19" AndAlso t.Nombre = "Carga SA")
     End Sub
 End Class
