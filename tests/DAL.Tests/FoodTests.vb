@@ -20,32 +20,49 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F3_F4_F5_OrderAndLinesThroughProcedures()
-        Dim dal As New DALPedidoFood
+    Sub F3_OrderThroughProcedure()
         Dim p As New PedidoFood With {.Nit = "555", .Nombre = "F3", .Descripcion = "mesa 1", .IdUsuario = "U1", .IdCliente = "CF3", .IdVendedor = "V-F3"}
-        dal.InsertPedidoFood(p)
-        Assert.Equal("F3 1 1", Db.Scalar("SELECT concat_ws(' ', Nombre, Estado, IdTipo) FROM tblpedidofood WHERE IdPedido = @0", p.IdPedido))
-        dal.InsertDetPedidoFood(New detPedidoFood With {.IdPedido = CInt(p.IdPedido), .IdProducto = "501", .Cantidad = 2D, .Precio = 7.5D, .Descripcion = "sopa"})
-        dal.calldetpedidofood(CLng(p.IdPedido), 502, 3D, 4D, Nothing)
-        Dim lines = New DALDetPedidoFood().ListDetPedidoFood(CLng(p.IdPedido))
-        Assert.Equal({"501 15.00 CENTRAL", "502 12.00 CENTRAL"}, lines.Select(Function(l) l.IdProducto & " " & l.SubTotal.ToString("0.00") & " " & l.IdSucursal).OrderBy(Function(s) s))
+        Call New DALPedidoFood().InsertPedidoFood(p)
+        Assert.Equal("F3 555 V-F3 1 1", Db.Scalar("SELECT concat_ws(' ', Nombre, Nit, IdVendedor, Estado, IdTipo) FROM tblpedidofood WHERE IdPedido = @0", p.IdPedido))
     End Sub
 
     <Fact>
-    Sub F6_F7_F8_F9_F10_SearchAndLists()
+    Sub F4_LineThroughProcedure()
+        Call New DALPedidoFood().InsertDetPedidoFood(New detPedidoFood With {.IdPedido = 40, .IdProducto = "501", .Cantidad = 2D, .Precio = 7.5D, .Descripcion = "sopa"})
+        Assert.Equal("501 15.00 CENTRAL sopa 1", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, IdSucursal, Descripcion, Estado) FROM tbldetpedidofood WHERE IdPedido = 40"))
+    End Sub
+
+    <Fact>
+    Sub F5_LineThroughCall()
+        Call New DALPedidoFood().calldetpedidofood(50, 502, 3D, 4D, Nothing)
+        Assert.Equal("502 12.00 CENTRAL  1", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, IdSucursal, Descripcion, Estado) FROM tbldetpedidofood WHERE IdPedido = 50"))
+    End Sub
+
+    <Fact>
+    Sub F6_F7_SearchByIdAndByIdList()
         Dim open = AddPedidoFood("V-F6", 1)
         Dim served = AddPedidoFood("V-F6", 30)
+        AddPedidoFood("V-F6", 1)
         Dim dal As New DALPedidoFood
         Dim found = dal.SearchById(open)
         Assert.Equal("4455", found.Nit)
         Assert.Equal(35.5D, found.Monto)
         Assert.Null(dal.SearchById(-1))
         Assert.Equal({CStr(open), CStr(served)}, dal.ListPedidoFood(open & "," & served).Select(Function(f) f.IdPedido).OrderBy(Function(s) CInt(s)))
+    End Sub
+
+    <Fact>
+    Sub F8_F9_F10_OpenOrdersOfAllAndOfSellerAndMaxId()
+        Dim open = AddPedidoFood("V-F8", 1)
+        Dim served = AddPedidoFood("V-F8", 30)
+        Dim other = AddPedidoFood("V-F8B", 1)
+        Dim dal As New DALPedidoFood
         Dim estado1 = dal.ListPedidoFood()
         Assert.Contains(estado1, Function(f) f.IdPedido = CStr(open))
+        Assert.Contains(estado1, Function(f) f.IdPedido = CStr(other))
         Assert.DoesNotContain(estado1, Function(f) f.IdPedido = CStr(served))
-        Assert.Equal(CStr(open), Assert.Single(dal.ListPedidoFoodByIdUsuario("V-F6")).IdPedido)
-        Assert.Equal(CLng(Db.Scalar("SELECT max(IdPedido) FROM tblpedidofood")), dal.FindMaxId())
+        Assert.Equal(CStr(open), Assert.Single(dal.ListPedidoFoodByIdUsuario("V-F8")).IdPedido)
+        Assert.Equal(CLng(other), dal.FindMaxId())
     End Sub
 
     <Fact>
@@ -84,7 +101,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F17_F18_F19_F20_LocalInvoices()
+    Sub F17_F18_F19_LocalInvoicesAndSales()
         Db.Exec("INSERT INTO tblproductoslocal (IdProducto, descripcion, PrecioVenta) VALUES ('PF17', 'Api', 8)")
         Dim inJuly = CInt(Db.Scalar("INSERT INTO tblfacturaslocal (IdEmpresa, Nit, Nombre, NroAutorizacion, FechaEmision, TotalFactura, Estado, NroDoc) VALUES ('E1', '99', 'Perez', 7001, '2026-07-15 10:00', 24, 1, 17); SELECT LAST_INSERT_ID()"))
         Dim inMay = CInt(Db.Scalar("INSERT INTO tblfacturaslocal (IdEmpresa, FechaEmision, TotalFactura) VALUES ('E1', '2026-05-15 10:00', 8); SELECT LAST_INSERT_ID()"))
@@ -93,13 +110,17 @@ Public Class FoodTests
         Dim all = dal.ListAll()
         Assert.Contains(all, Function(f) f.IdFactura = inJuly AndAlso f.NroAutorizacion = 7001 AndAlso f.TotalFactura = 24D AndAlso f.NroDoc = 17)
         Assert.Contains(all, Function(f) f.IdFactura = inMay)
-        Dim july = Assert.Single(dal.ListAllByDate("2026-07-01", "2026-07-31"))
-        Assert.Equal("Perez", july.Nombre)
+        Assert.Equal("Perez", Assert.Single(dal.ListAllByDate("2026-07-01", "2026-07-31")).Nombre)
         Dim ventas = Assert.Single(dal.GetVentasByDate("2026-07-01", "2026-07-31"))
         Assert.Equal(3, ventas.Cantidad)
         Assert.Equal("Api", ventas.NombreProduct)
         Assert.Equal(8D, ventas.PrecioProduct)
-        Dim lines = New DALDetFacturaLocal().ListAllByFactura(inJuly)
-        Assert.Equal({16D, 8D}, lines.Select(Function(l) l.SubTotal))
+    End Sub
+
+    <Fact>
+    Sub F20_LinesOfInvoice()
+        Db.Exec("INSERT INTO tbldetfacturaslocal (IdFactura, IdEmpresa, IdProducto, Precio, Cantidad, SubTotal) VALUES (20, 'E1', 'PF20', 8, 2, 16), (20, 'E1', 'PF20B', 4, 1, 4), (21, 'E1', 'PF20', 8, 1, 8)")
+        Dim lines = New DALDetFacturaLocal().ListAllByFactura(20)
+        Assert.Equal({"PF20 16.00", "PF20B 4.00"}, lines.Select(Function(l) l.IdProducto & " " & l.SubTotal.ToString("0.00")))
     End Sub
 End Class

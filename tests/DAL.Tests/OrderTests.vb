@@ -53,25 +53,24 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M9_M10_PedidoMovilCreateThenDeliver()
+    Sub M9_PedidoMovilCreate()
         Dim dal As New DALPedidoMovil
         Dim p As New PedidoMovil With {.IdAlmacen = "A9", .IdCliente = "CL9", .IdVendedor = "V-M9", .IdSucursal = "S1", .Nit = "99", .nombre = "O'Brien", .fecha = New Date(2026, 7, 3, 8, 0, 0),
             .NroDoc = 5, .Monto = 80.5, .latitud = "-17.1", .longitud = "-63.1", .estado = 1, .IdFactura = 0, .IdDosificacion = 0, .tipo = 1, .Anticipo = 10, .Descuento = 1.5D,
             .Saldo = 69, .IdMotivo = 0, .Descripcion = "pedido", .FecEnt = New Date(2026, 7, 4, 9, 0, 0), .IdTipoVenta = "CONTADO", .Costo = 50, .Volumen = 1, .Peso = 2, .Bulto = 3,
             .StatusType = Enumerator.StatusType.Create}
         dal.Save(p, New ParametroMobil With {.IdUsuario = "U9"})
-        Dim id = CLng(Db.Scalar("SELECT IdPedido FROM tblpedidosmobil WHERE IdVendedor = 'V-M9'"))
-        Dim saved = dal.getByIdPedido(id)
-        Assert.Equal("O'Brien", saved.nombre)
-        Assert.Equal(80.5, saved.Monto)
-        Assert.Equal(New Date(2026, 7, 4, 9, 0, 0), saved.FecEnt)
-        Assert.Equal("U9", Db.Scalar("SELECT IdUsuario FROM tblpedidosmobil WHERE IdPedido = @0", id))
+        Assert.Equal("O'Brien 80.5 69 2026-07-04 09:00:00 CONTADO U9 0", Db.Scalar("SELECT concat_ws(' ', Nombre, Monto, Saldo, FecEnt, IdTipoVenta, IdUsuario, IdMotivo) FROM tblpedidosmobil WHERE IdVendedor = 'V-M9'"))
+    End Sub
 
+    <Fact>
+    Sub M10_PedidoMovilDeliver()
+        Dim id = AddPedido("V-M10", "CL10", 2, "2026-07-01", 100)
         Dim entrega As New PedidoMovil With {.IdPedido = id.ToString(), .Monto = 75.25, .Saldo = 0, .Descuento = 5.25D, .Entregado = New Date(2026, 7, 5, 16, 45, 0),
             .latitud = "-17.2", .longitud = "-63.2", .StatusType = Enumerator.StatusType.Update}
-        dal.Save(entrega, Nothing)
+        Call New DALPedidoMovil().Save(entrega, Nothing)
         Assert.Equal(CInt(Enumerator.StatusType.None), entrega.StatusType)
-        Assert.Equal("30 75.25 5.25 2026-07-05 16:45:00 -17.2", Db.Scalar("SELECT concat_ws(' ', Estado, Monto, Descuento, Entregado, Latitud) FROM tblpedidosmobil WHERE IdPedido = @0", id))
+        Assert.Equal("30 75.25 0 5.25 2026-07-05 16:45:00 -17.2", Db.Scalar("SELECT concat_ws(' ', Estado, Monto, Saldo, Descuento, Entregado, Latitud) FROM tblpedidosmobil WHERE IdPedido = @0", id))
     End Sub
 
     <Fact>
@@ -83,45 +82,73 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M12_M13_InvoiceNumberAndFactura()
+    Sub M12_UpdateOnlyPedidoSetsInvoiceNumbers()
         Dim id = AddPedido("V-M12", "CL12", 2, "2026-07-01", 0)
-        Dim dal As New DALPedidoMovil
         Dim p As New PedidoMovil With {.IdPedidoServer = id.ToString(), .IdFactura = 120, .IdDosificacion = 12, .StatusType = Enumerator.StatusType.Update}
-        dal.UpdateOnlyPedido(p)
+        Call New DALPedidoMovil().UpdateOnlyPedido(p)
+        Assert.Equal(CInt(Enumerator.StatusType.None), p.StatusType)
         Assert.Equal("120 12", Db.Scalar("SELECT concat(IdFactura, ' ', IdDosificacion) FROM tblpedidosmobil WHERE IdPedido = @0", id))
+    End Sub
 
-        Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, IdDosificacion, estado) VALUES ('U13', 'V-M12', 'IMEI-M13', 13, 1)")
-        p.IdFactura = 130
-        p.ControlCode = "7A-3F"
-        dal.InsertFactura(p, New ParametroMobil With {.IdUsuario = "U13", .IdVendedor = "V-M12", .Imei = "IMEI-M13"})
+    <Fact>
+    Sub M13_InsertFacturaThroughProcedure()
+        Dim id = AddPedido("V-M13", "CL13", 2, "2026-07-01", 0)
+        Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, IdDosificacion, estado) VALUES ('U13', 'V-M13', 'IMEI-M13', 13, 1)")
+        Dim p As New PedidoMovil With {.IdPedidoServer = id.ToString(), .IdFactura = 130, .ControlCode = "7A-3F"}
+        Call New DALPedidoMovil().InsertFactura(p, New ParametroMobil With {.IdUsuario = "U13", .IdVendedor = "V-M13", .Imei = "IMEI-M13"})
         Assert.Equal("130 13 7A-3F", Db.Scalar("SELECT concat_ws(' ', IdFactura, IdDosificacion, ControlCode) FROM tblpedidosmobil WHERE IdPedido = @0", id))
     End Sub
 
     <Fact>
-    Sub M14_M15_ListPedidoMobilBySellersDatesAndEstados()
+    Sub M14_ListPedidoMobilBySellersDatesAndEstados()
         Dim a = AddPedido("V-M14", "CL14", 1, "2026-07-10", 0)
         Dim b = AddPedido("V-M14", "CL14", 2, "2026-07-11", 0)
         AddPedido("V-M14", "CL14", 0, "2026-07-11", 0)
-        AddPedido("V-M14", "CL14", 1, "2026-08-01", 0)
-        AddPedido("V-M14B", "CL14", 1, "2026-07-10", 0)
+        AddPedido("V-M14", "CL14", 2, "2026-08-01", 0)
+        AddPedido("V-M14B", "CL14", 2, "2026-07-10", 0)
         Dim dal As New DALPedidoMovil
         Assert.Equal(CStr(b), Assert.Single(dal.ListPedidoMobil("'V-M14'", "2026-07-01", "2026-07-31", "2")).IdPedido)
         Assert.Equal({CStr(a), CStr(b)}, dal.ListPedidoMobil("V-M14", "2026-07-01", "2026-07-31", "").Select(Function(p) p.IdPedido))
-        Assert.Equal(3, dal.ListPedidoMobil("V-M14", "2026-07-01", "2026-07-31").Count)
-        Assert.Equal(4, dal.ListPedidoMobil("V-M14,V-M14B", "2026-07-01", "2026-07-31").Count)
+        Assert.Equal(2, dal.ListPedidoMobil("V-M14,V-M14B", "2026-07-01", "2026-07-31", "'2'").Count)
     End Sub
 
     <Fact>
-    Sub M16_M17_M18_ShippedOrders()
+    Sub M15_ListPedidoMobilBySellersAndDates()
+        AddPedido("V-M15", "CL15", 1, "2026-07-10", 0)
+        AddPedido("V-M15", "CL15", 0, "2026-07-11", 0)
+        AddPedido("V-M15", "CL15", 1, "2026-08-01", 0)
+        AddPedido("V-M15B", "CL15", 1, "2026-07-10", 0)
+        Dim dal As New DALPedidoMovil
+        Assert.Equal(2, dal.ListPedidoMobil("V-M15", "2026-07-01", "2026-07-31").Count)
+        Assert.Equal(3, dal.ListPedidoMobil("V-M15, V-M15B", "2026-07-01", "2026-07-31").Count)
+    End Sub
+
+    <Fact>
+    Sub M16_ShippedOrdersOfShipmentBetweenDates()
         Dim a = AddPedido("V-M16", "CL16", 32, "2026-07-10", 0, "E16")
         AddPedido("V-M16", "CL16", 2, "2026-07-10", 0, "E16")
-        AddPedido("V-M16", "CL16", 32, "2026-09-10", 0, "E16B")
-        Dim dal As New DALPedidoMovil
-        Dim shipped = Assert.Single(dal.ListPedidoMobilByTransportista("E16", "2026-07-01", "2026-07-31"))
+        AddPedido("V-M16", "CL16", 32, "2026-09-10", 0, "E16")
+        Dim shipped = Assert.Single(New DALPedidoMovil().ListPedidoMobilByTransportista("E16", "2026-07-01", "2026-07-31"))
         Assert.Equal(CStr(a), shipped.IdPedido)
         Assert.Equal(2.5D, shipped.Peso)
-        Assert.Equal(2, dal.ListByUser("V-M16").Count)
-        Assert.Equal("E16", Assert.Single(dal.ListByUserTransportista("E16")).IdEnvio)
+    End Sub
+
+    <Fact>
+    Sub M17_ShippedOrdersOfSeller()
+        Dim a = AddPedido("V-M17", "CL17", 32, "2026-07-10", 0, "E17")
+        AddPedido("V-M17", "CL17", 2, "2026-07-10", 0, "E17")
+        Dim shipped = Assert.Single(New DALPedidoMovil().ListByUser("V-M17"))
+        Assert.Equal(CStr(a), shipped.IdPedido)
+        Assert.Equal("E17", shipped.IdEnvio)
+    End Sub
+
+    <Fact>
+    Sub M18_ShippedOrdersOfShipment()
+        Dim a = AddPedido("V-M18", "CL18", 32, "2026-07-10", 0, "E18")
+        AddPedido("V-M18", "CL18", 1, "2026-07-10", 0, "E18")
+        Dim shipped = Assert.Single(New DALPedidoMovil().ListByUserTransportista("E18"))
+        Assert.Equal(CStr(a), shipped.IdPedido)
+        Assert.Equal(New Date(2026, 7, 9, 10, 0, 0), shipped.FecEnt)
     End Sub
 
     <Fact>
@@ -141,14 +168,20 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M21_M22_M23_OrderByIdLastOfCustomerAndMaxId()
+    Sub M21_M22_OrderByIdAndLastOfCustomer()
         AddPedido("V-M21", "CL21", 2, "2026-06-01", 0, tipo:=3)
         Dim last = AddPedido("V-M21", "CL21", 2, "2026-06-05", 0, tipo:=3)
         AddPedido("V-M21", "CL21", 2, "2026-06-09", 0, tipo:=4)
+        AddPedido("V-M21", "CL21", 1, "2026-06-10", 0, tipo:=3)
         Dim dal As New DALPedidoMovil
         Assert.Equal("CL21", dal.getByIdPedido(last).IdCliente)
         Assert.Equal(CStr(last), dal.ListUltPedidosByCliente("CL21", "3").IdPedido)
-        Assert.Equal(CLng(Db.Scalar("SELECT max(IdPedido) FROM tblpedidosmobil")), dal.FindMaxId())
+    End Sub
+
+    <Fact>
+    Sub M23_PedidoMovilMaxId()
+        AddPedido("V-M23", "CL23", 1, "2026-06-01", 0)
+        Assert.Equal(CLng(Db.Scalar("SELECT max(IdPedido) FROM tblpedidosmobil")), New DALPedidoMovil().FindMaxId())
     End Sub
 
     <Fact>
@@ -170,21 +203,23 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M28_M29_M30_M31_ProformaAndLine()
+    Sub M28_M29_M30_ProformaSaveSearchAndMaxId()
         Dim dal As New DALProformas
         Dim q As New Proformas With {.IdEmpresa = "E1", .IdCliente = "CL28", .IdVendedor = "V-M28", .IdSucursal = "S1", .NroDoc = 28, .Fecha = New Date(2026, 7, 9), .Valido = New Date(2026, 7, 19),
             .Descripcion = "cotizacion", .Descargo = "-", .Tc = 6.96D, .Monto = 120.5D, .IdAlmacen = "A1", .Anticipo = 20D, .Saldo = 100.5D, .IdUsuario = "U1", .StatusType = Enumerator.StatusType.Add}
         dal.Save(q)
         Dim id = dal.FindMaxId()
         Assert.Equal("CL28 120.50 6.9600 1", Db.Scalar("SELECT concat_ws(' ', IdCliente, Monto, Tc, Estado) FROM tblproformas WHERE IdProforma = @0", id))
-
-        Dim line As New DetProformas With {.IdProforma = CInt(id), .IdProducto = "P28", .Enviado = 2D, .Precio = 5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.New}
-        Call New DALDetProformas().Save(line)
-        Assert.Equal("P28 10.00", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal) FROM tbldetproformas WHERE IdProforma = @0", id))
-
         Dim pedido = AddPedido("V-M29", "CL29", 1, "2026-07-09", 0)
         Assert.Equal("Ana", dal.SearchById(CStr(pedido)).cliente)
         Assert.Null(dal.SearchById("0"))
+    End Sub
+
+    <Fact>
+    Sub M31_ProformaLine()
+        Dim line As New DetProformas With {.IdProforma = 31, .IdProducto = "P31", .Enviado = 2D, .Precio = 5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.New}
+        Call New DALDetProformas().Save(line)
+        Assert.Equal("P31 2.00 10.00", Db.Scalar("SELECT concat_ws(' ', IdProducto, Enviado, SubTotal) FROM tbldetproformas WHERE IdProforma = 31"))
     End Sub
 
     <Fact>

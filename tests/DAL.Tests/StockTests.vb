@@ -53,65 +53,85 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S8_S9_S10_InventoryCountAndLine()
+    Sub S8_S9_InventoryCountAndMaxId()
         Dim dal As New DALInventarioMobil
         Dim inv As New InventarioMobil With {.IdAlmacen = "AS8", .Fecha = New Date(2026, 9, 1, 10, 0, 0), .NroDoc = 8, .Tipo = 1, .Descripcion = "conteo", .Estado = 1, .IdUsuario = "U1",
             .StatusType = Enumerator.StatusType.Add}
         dal.Save(inv)
-        Dim id = dal.FindMaxId()
-        Assert.Equal("AS8 2026-09-01 10:00:00 conteo", Db.Scalar("SELECT concat_ws(' ', IdAlmacen, Fecha, Descripcion) FROM tblinventariomobil WHERE IdRegistro = @0", id))
-        Dim line As New DetInventarioMobil With {.IdRegistro = CInt(id), .Pos1 = "A", .IdProducto = "S8", .Descripcion = "Libro", .Costo = 2D, .Cantidad = 3D, .Precio = 4D, .SubTotal = 12D,
+        Assert.Equal("AS8 2026-09-01 10:00:00 8 conteo", Db.Scalar("SELECT concat_ws(' ', IdAlmacen, Fecha, NroDoc, Descripcion) FROM tblinventariomobil WHERE IdRegistro = @0", dal.FindMaxId()))
+    End Sub
+
+    <Fact>
+    Sub S10_InventoryLine()
+        Dim line As New DetInventarioMobil With {.IdRegistro = 10, .Pos1 = "A", .IdProducto = "S10", .Descripcion = "Libro", .Costo = 2D, .Cantidad = 3D, .Precio = 4D, .SubTotal = 12D,
             .Estado = 1, .Tipo = 1, .StatusType = Enumerator.StatusType.New}
         Call New DALDetInventarioMobil().Save(line)
-        Assert.Equal("S8 12.00 A", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, Pos1) FROM tbldetinventariomobil WHERE IdRegistro = @0", id))
+        Assert.Equal("S10 3.00 12.00 A", Db.Scalar("SELECT concat_ws(' ', IdProducto, Cantidad, SubTotal, Pos1) FROM tbldetinventariomobil WHERE IdRegistro = 10"))
     End Sub
 
+    ''' <summary>An open transfer from origen to destino, written by SQL; returns its IdTraspaso.</summary>
+    Private Function AddTraspaso(origen As String, destino As String, ParamArray lineas As Object()) As Integer
+        Dim id = CInt(Db.Scalar("INSERT INTO tbltraspasoeditorial (IdAlmacenOri, IdAlmacenDes, fecha, Estado) VALUES (@0, @1, '2026-09-02 09:00', 1); SELECT LAST_INSERT_ID()", origen, destino))
+        For i = 0 To lineas.Length - 1 Step 2
+            Db.Exec("INSERT INTO tbldettraspasoeditorial (IdTraspaso, IdAlmacenOri, IdProducto, Cantidad, IdAlmacenDes, Recibido) VALUES (@0, @1, @2, @3, @4, 0)", id, origen, lineas(i), lineas(i + 1), destino)
+        Next
+        Return id
+    End Function
+
     <Fact>
-    Sub S11_to_S15_TransferWrittenListedAndConsolidated()
-        AddProducto("S11", "AS11", 10)
-        AddProducto("S11", "AS11B", 1)
-        AddProducto("S11B", "AS11", 6)
-        Dim empresa As New Company With {.IdEmpresa = "E1"}
+    Sub S11_TransferThroughProcedure()
         Dim t As New Traspaso With {.IdAlmacenOri = "AS11", .IdAlmacenDes = "AS11B", .Descripcion = "reposicion"}
-        Call New DALTraspaso().InsertTraspasoEditorial(t, empresa)
-        Assert.True(t.IdTraspaso > 0)
-        Dim det As New DALDetTraspaso
-        det.InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S11", .Cantidad = 4}, empresa)
-        det.InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S11B", .Cantidad = 2}, empresa)
-        Assert.Equal({4.0, 2.0}, det.ListByIdTraspaso(t.IdTraspaso).Select(Function(d) d.Cantidad))
-        Assert.Equal(t.IdTraspaso, Assert.Single(New DALTraspaso().ListByAlmacen("V1", "AS11B")).IdTraspaso)
-
-        t.StatusType = Entities.Enumerator.StatusType.Update
-        Call New DALTraspaso().Save(t)
-        Assert.Equal(CInt(Entities.Enumerator.StatusType.NoAction), t.StatusType)
-        Assert.Empty(New DALTraspaso().ListByAlmacen("V1", "AS11B"))
-        Assert.Equal("AS11 S11 6.00,AS11 S11B 4.00,AS11B S11 5.00,AS11B S11B 2.00",
-                     Db.Scalar("SELECT group_concat(concat_ws(' ', IdAlmacen, IdProducto, disponibilidad) ORDER BY IdAlmacen, IdProducto) FROM tblinventarioeditorial WHERE IdAlmacen LIKE 'AS11%'"))
-        Assert.All(det.ListByIdTraspaso(t.IdTraspaso), Sub(d) Assert.Equal(d.Cantidad, d.Recibido))
+        Call New DALTraspaso().InsertTraspasoEditorial(t, New Company With {.IdEmpresa = "E1"})
+        Assert.Equal("AS11 AS11B reposicion DEMO E1 1", Db.Scalar("SELECT concat_ws(' ', IdAlmacenOri, IdAlmacenDes, Descripcion, IdUsuario, IdEmpresa, Estado) FROM tbltraspasoeditorial WHERE IdTraspaso = @0", t.IdTraspaso))
     End Sub
 
     <Fact>
-    Sub S15_DetTraspasoSaveEditConsolidates()
-        AddProducto("S15", "AS15", 9)
-        Dim empresa As New Company With {.IdEmpresa = "E1"}
-        Dim t As New Traspaso With {.IdAlmacenOri = "AS15", .IdAlmacenDes = "AS15B", .Descripcion = "envio", .IdUsuario = "U1"}
-        Call New DALTraspaso().InsertTraspasoEditorial(t, empresa)
-        Dim det As New DALDetTraspaso
-        det.InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S15", .Cantidad = 9}, empresa)
-        t.StatusType = Traspaso.Enumerator.StatusType.Edit
-        det.Save(t)
-        Assert.Equal(CInt(Traspaso.Enumerator.StatusType.Nothing), t.StatusType)
-        Assert.Equal("AS15 0.00,AS15B 9.00", Db.Scalar("SELECT group_concat(concat_ws(' ', IdAlmacen, disponibilidad) ORDER BY IdAlmacen) FROM tblinventarioeditorial WHERE IdProducto = 'S15'"))
+    Sub S12_TransferLineThroughProcedure()
+        Dim t As New Traspaso With {.IdTraspaso = 12, .IdAlmacenOri = "AS12", .IdAlmacenDes = "AS12B"}
+        Call New DALDetTraspaso().InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S12", .Cantidad = 4}, New Company With {.IdEmpresa = "E1"})
+        Assert.Equal("AS12 S12 4 AS12B E1 0", Db.Scalar("SELECT concat_ws(' ', IdAlmacenOri, IdProducto, Cantidad, IdAlmacenDes, IdEmpresa, Recibido) FROM tbldettraspasoeditorial WHERE IdTraspaso = 12"))
     End Sub
 
     <Fact>
-    Sub S16_S17_PurchaseAndLine()
+    Sub S13_S14_TransferLinesAndOpenTransfersIntoWarehouse()
+        Dim id = AddTraspaso("AS13", "AS13B", "S13", 4, "S13B", 2)
+        Dim closed = AddTraspaso("AS13", "AS13B")
+        Db.Exec("UPDATE tbltraspasoeditorial SET Estado = 2 WHERE IdTraspaso = @0", closed)
+        Assert.Equal({"S13 4", "S13B 2"}, New DALDetTraspaso().ListByIdTraspaso(id).Select(Function(d) d.IdProducto & " " & d.Cantidad))
+        Dim open = Assert.Single(New DALTraspaso().ListByAlmacen("V1", "AS13B"))
+        Assert.Equal(CLng(id), open.IdTraspaso)
+        Assert.Equal("AS13", open.IdAlmacenOri)
+    End Sub
+
+    <Fact>
+    Sub S15_SaveConsolidatesTransfer()
+        AddProducto("S15", "AS15", 10)
+        AddProducto("S15", "AS15B", 1)
+        AddProducto("S15B", "AS15", 6)
+        Dim first As New Traspaso With {.IdTraspaso = AddTraspaso("AS15", "AS15B", "S15", 4, "S15B", 2), .StatusType = Entities.Enumerator.StatusType.Update}
+        Call New DALTraspaso().Save(first)
+        Assert.Equal(CInt(Entities.Enumerator.StatusType.NoAction), first.StatusType)
+        Dim second As New Traspaso With {.IdTraspaso = AddTraspaso("AS15", "AS15B", "S15", 6), .IdUsuario = "U1", .StatusType = Traspaso.Enumerator.StatusType.Edit}
+        Call New DALDetTraspaso().Save(second)
+        Assert.Equal(CInt(Traspaso.Enumerator.StatusType.Nothing), second.StatusType)
+        Assert.Empty(New DALTraspaso().ListByAlmacen("V1", "AS15B"))
+        Assert.Equal("AS15 S15 0.00,AS15 S15B 4.00,AS15B S15 11.00,AS15B S15B 2.00",
+                     Db.Scalar("SELECT group_concat(concat_ws(' ', IdAlmacen, IdProducto, disponibilidad) ORDER BY IdAlmacen, IdProducto) FROM tblinventarioeditorial WHERE IdAlmacen LIKE 'AS15%'"))
+        Assert.All(New DALDetTraspaso().ListByIdTraspaso(first.IdTraspaso), Sub(d) Assert.Equal(d.Cantidad, d.Recibido))
+    End Sub
+
+    <Fact>
+    Sub S16_PurchaseThroughProcedure()
         Dim c As New Compras With {.IdEmpresa = "E1", .IdCliente = "PROV1", .IdSucursal = "S1", .Descripcion = "compra S16", .Tc = 6.96D, .MontoCompra = 150D, .IdUsuario = "U1",
             .IdTipoCompra = 1, .IdGestion = 2026, .IdAlmacen = "A1", .MontoPagado = 50D, .Estado = 1, .NroDoc = 16, .Doc = "F-16"}
         Call New DALCompra().Insert(c)
-        Assert.Equal("compra S16 150.00 F-16", Db.Scalar("SELECT concat_ws(' ', Descripcion, Monto, Doc) FROM tblcompras WHERE IdCompra = @0", c.IdCompra))
-        Call New DALDetCompra().Insert(New DetailCompras With {.IdCompra = c.IdCompra, .IdProducto = "S17", .SubTotal = 30D, .Cantidad = 3D, .Precio = 12D, .Descripcion = "libro"})
-        Assert.Equal("S17 30.00 3.00 12.00", Db.Scalar("SELECT concat_ws(' ', IdProducto, Costo, Cantidad, Venta) FROM tbldetcompras WHERE IdCompra = @0", c.IdCompra))
+        Assert.Equal("compra S16 150.00 50.00 F-16 0", Db.Scalar("SELECT concat_ws(' ', Descripcion, Monto, MontoPagado, Doc, IdCuenta) FROM tblcompras WHERE IdCompra = @0", c.IdCompra))
+    End Sub
+
+    <Fact>
+    Sub S17_PurchaseLineThroughProcedure()
+        Call New DALDetCompra().Insert(New DetailCompras With {.IdCompra = 17, .IdProducto = "S17", .SubTotal = 30D, .Cantidad = 3D, .Precio = 12D, .Descripcion = "libro"})
+        Assert.Equal("S17 30.00 3.00 12.00 libro", Db.Scalar("SELECT concat_ws(' ', IdProducto, Costo, Cantidad, Venta, Descripcion) FROM tbldetcompras WHERE IdCompra = 17"))
     End Sub
 
     <Fact>
