@@ -48,6 +48,17 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
+    Sub C3_SearchByNitGivesNothingWhenServerRefuses()
+        Dim setting = Environment.GetEnvironmentVariable("DAL_CONNECTION_STRING")
+        Environment.SetEnvironmentVariable("DAL_CONNECTION_STRING", "Server=127.0.0.1;Port=1;Uid=dal;Pwd=dal;SslMode=None;Connection Timeout=2")
+        Try
+            Assert.Null(New DALCLientes().searchByNit("C3"))
+        Finally
+            Environment.SetEnvironmentVariable("DAL_CONNECTION_STRING", setting)
+        End Try
+    End Sub
+
+    <Fact>
     Sub C4_ListAllActiveClientes()
         AddCliente("C4")
         AddCliente("C4X")
