@@ -731,7 +731,7 @@ Public Class DALCLientesDistribucion
 
             ' An aggregate without GROUP BY always returns exactly one row. With no matching
             ' orders, the count is 0 and IFNULL turns the NULL sum into 0.
-            sqlquery_ = " select count(IdPedido) as TotalPedidos,IFNULL(sum(monto), 0) as TotalMonto  From tblpedidosmobil  Where Estado = 2 And IdCliente = @IdCliente  And fecha BETWEEN DATE_SUB(CURDATE(),INTERVAL @tiempo DAY) and CURDATE() "
+            sqlquery_ = " select count(IdPedido) as TotalPedidos,IFNULL(sum(monto), 0) as TotalMonto  From tblpedidosmobil  Where Estado = 2 And IdCliente = @IdCliente  And DATE(fecha) BETWEEN DATE_SUB(CURDATE(),INTERVAL @tiempo DAY) and CURDATE() "
 
             Dim cmd As MySqlCommand = New MySqlCommand
             Dim dr As MySqlDataReader

@@ -21,7 +21,7 @@ Public Class DALReporteDisponible
             Dim SQLString As String
 
 
-            SQLString = " Select pp.*,ie.Disponibilidad as Disponible,(ie.Disponibilidad - pp.Pedidos) as Saldo  from tblinventarioeditorial ie,  (Select p.IdProducto As IdProducto,p.Descripcion,pm.IdAlmacen,SUM(dp.Cantidad*tp.Cantidad) As Pedidos  from tblproductos p  inner Join tbldetpedidosmobil dp on dp.IdProducto And p.IdProducto  inner Join tbltipoprecios tp On tp.IdProducto = dp.IdProducto And dp.IdTipo = tp.IdTipo And p.idproducto = dp.idproducto  inner Join tblpedidosmobil pm on pm.IdPedido = dp.IdPedido And pm.IdAlmacen =@IdAlmacen   where  pm.Estado = 1 group by p.IdProducto, p.Descripcion, pm.IdAlmacen ) pp   where ie.IdProducto = pp.IdProducto And ie.IdAlmacen = pp.IdAlmacen "
+            SQLString = " Select pp.*,ie.Disponibilidad as Disponible,(ie.Disponibilidad - pp.Pedidos) as Saldo  from tblinventarioeditorial ie,  (Select p.IdProducto As IdProducto,p.Descripcion,pm.IdAlmacen,SUM(dp.Cantidad*tp.Cantidad) As Pedidos  from tblproductos p  inner Join tbldetpedidosmobil dp on dp.IdProducto = p.IdProducto  inner Join tbltipoprecios tp On tp.IdProducto = dp.IdProducto And dp.IdTipo = tp.IdTipo And p.idproducto = dp.idproducto  inner Join tblpedidosmobil pm on pm.IdPedido = dp.IdPedido And pm.IdAlmacen =@IdAlmacen   where  pm.Estado = 1 group by p.IdProducto, p.Descripcion, pm.IdAlmacen ) pp   where ie.IdProducto = pp.IdProducto And ie.IdAlmacen = pp.IdAlmacen "
 
             Dim cmd As MySqlCommand = New MySqlCommand()
             cmd.Connection = conection.conexion

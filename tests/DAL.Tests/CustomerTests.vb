@@ -162,10 +162,10 @@ Public Class CustomerTests
 
     <Fact>
     Sub C15_GetHistPedidosCountsDeliveredOrders()
-        Db.Exec("INSERT INTO tblpedidosmobil (IdCliente, Estado, Monto, fecha) VALUES ('C15', 2, 10, now() - INTERVAL 1 DAY), ('C15', 2, 5, now() - INTERVAL 2 DAY), ('C15', 1, 7, now() - INTERVAL 1 DAY), ('C15', 2, 9, now() - INTERVAL 40 DAY)")
+        Db.Exec("INSERT INTO tblpedidosmobil (IdCliente, Estado, Monto, fecha) VALUES ('C15', 2, 20, now()), ('C15', 2, 10, now() - INTERVAL 1 DAY), ('C15', 2, 5, now() - INTERVAL 2 DAY), ('C15', 1, 7, now() - INTERVAL 1 DAY), ('C15', 2, 9, now() - INTERVAL 40 DAY)")
         Dim h = New DALCLientesDistribucion().getHistPedidos("30", "C15")
-        Assert.Equal(2.0, h.TotalPedidos)
-        Assert.Equal(15.0, h.TotalMonto)
+        Assert.Equal(3.0, h.TotalPedidos)
+        Assert.Equal(35.0, h.TotalMonto)
     End Sub
 
     <Fact>

@@ -224,13 +224,13 @@ Public Class OrderTests
 
     <Fact>
     Sub M32_StockAgainstActiveOrders()
-        Db.Exec("INSERT INTO tblproductos (IdProducto, descripcion) VALUES ('3201', 'Cuaderno')")
-        Db.Exec("INSERT INTO tbltipoprecios VALUES ('3201', 1, 12)")
-        Db.Exec("INSERT INTO tblinventarioeditorial (IdAlmacen, IdProducto, disponibilidad) VALUES ('A32', '3201', 100)")
+        Db.Exec("INSERT INTO tblproductos (IdProducto, descripcion) VALUES ('LIB-3201', 'Cuaderno')")
+        Db.Exec("INSERT INTO tbltipoprecios VALUES ('LIB-3201', 1, 12)")
+        Db.Exec("INSERT INTO tblinventarioeditorial (IdAlmacen, IdProducto, disponibilidad) VALUES ('A32', 'LIB-3201', 100)")
         Dim active = AddPedido("V-M32", "CL32", 1, "2026-07-01", 0)
         Dim closed = AddPedido("V-M32", "CL32", 2, "2026-07-01", 0)
         Db.Exec("UPDATE tblpedidosmobil SET IdAlmacen = 'A32' WHERE IdVendedor = 'V-M32'")
-        Db.Exec("INSERT INTO tbldetpedidosmobil (IdPedido, IdProducto, Cantidad, IdTipo) VALUES (@0, '3201', 2, 1), (@1, '3201', 5, 1)", active, closed)
+        Db.Exec("INSERT INTO tbldetpedidosmobil (IdPedido, IdProducto, Cantidad, IdTipo) VALUES (@0, 'LIB-3201', 2, 1), (@1, 'LIB-3201', 5, 1)", active, closed)
         Dim r = Assert.Single(New DALReporteDisponible().listAll("A32"))
         Assert.Equal(24D, r.Pedidos)
         Assert.Equal(100D, r.Disponible)
