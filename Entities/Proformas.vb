@@ -6,6 +6,7 @@ Public Class Proformas
     Public Property IdAlmacen As String
     Public Property IdCliente As String
     Public Property IdEmpresa As String
+    Public Property IdProforma As Long
     Public Property IdSucursal As String
     Public Property IdUsuario As String
     Public Property IdVendedor As String

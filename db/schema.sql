@@ -73,7 +73,7 @@ CREATE TABLE tbldetproformas (IdDetProforma INT AUTO_INCREMENT PRIMARY KEY, IdPr
   SubTotal DECIMAL(12,2));
 
 CREATE TABLE tblpedidofood (IdPedido INT AUTO_INCREMENT PRIMARY KEY, IdTipo INT, IdCliente VARCHAR(50), IdVendedor VARCHAR(50),
-  Nit INT, Nombre VARCHAR(200), Descripcion VARCHAR(200), Fecha DATETIME, Monto DECIMAL(12,2), Estado INT,
+  Nit VARCHAR(50), Nombre VARCHAR(200), Descripcion VARCHAR(200), Fecha DATETIME, Monto DECIMAL(12,2), Estado INT,
   IdUsuario VARCHAR(50), IdFecha DATETIME);
 CREATE TABLE tbldetpedidofood (IdDetPedido INT AUTO_INCREMENT PRIMARY KEY, IdPedido INT, IdProducto VARCHAR(50),
   IdSucursal VARCHAR(50), Descripcion VARCHAR(200), Cantidad DECIMAL(12,2), Precio DECIMAL(12,2), SubTotal DECIMAL(12,2),

@@ -7,8 +7,8 @@ Public Class DALCLienteVenta
     ''' </summary>
     Public Function searchByNit(id As String) As ClienteVenta
 
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySql.Data.MySqlClient.MySqlDataAdapter
             Dim sSql As String
             Dim res As New ClienteVenta
@@ -32,6 +32,8 @@ Public Class DALCLienteVenta
             Return res
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 End Class

@@ -58,7 +58,7 @@ Public Class DALCLientes
                 cmd.Parameters.AddWithValue("@IdFecha", Format(Date.Now, "yyyy-MM-dd HH:mm"))
                 da.SelectCommand = cmd
                 ' The status becomes Obtain before the command runs. Because BEObj is ByRef, the
-                ' caller sees Obtain whether or not the insert succeeds.
+                ' caller sees Obtain whether or not the insert succeeds; a failure is rethrown.
                 BEObj.StatusType = Enumerator.StatusType.Obtain
                 ' Both statements execute here. They return no rows, so the reader is closed
                 ' straight away.
@@ -68,9 +68,9 @@ Public Class DALCLientes
             End If
 
         Catch ex As Exception
-            ' The exception is only written to the console and not rethrown, so the caller gets no
-            ' failure signal.
+            ' The exception is written to the console and rethrown to the caller.
             Console.WriteLine(ex.ToString)
+            Throw
         Finally
             ' Runs on every path, including after a caught exception.
             cn.dispose()
@@ -174,8 +174,8 @@ Public Class DALCLientes
     ''' </summary>
     Public Function listAll() As List(Of Clientes)
 
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySql.Data.MySqlClient.MySqlDataAdapter
             Dim sSql As String
             Dim res As New List(Of Clientes)
@@ -206,6 +206,8 @@ Public Class DALCLientes
             Return res
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
     ''' <summary>
@@ -213,8 +215,8 @@ Public Class DALCLientes
     ''' </summary>
     Public Function listProveedores() As List(Of Clientes)
 
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySql.Data.MySqlClient.MySqlDataAdapter
             Dim sSql As String
             Dim res As New List(Of Clientes)
@@ -245,6 +247,8 @@ Public Class DALCLientes
             Return res
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
     ''' <summary>

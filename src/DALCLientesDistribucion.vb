@@ -43,13 +43,13 @@ Public Class DALCLientesDistribucion
                 cmd.Parameters.AddWithValue("@Nombre", BEObj.nombre)
                 cmd.Parameters.AddWithValue("@Direccion", BEObj.direccion)
                 cmd.Parameters.AddWithValue("@Telefono", BEObj.telefono)
-                cmd.Parameters.AddWithValue("@Contacto", BEObj.nombre)
+                cmd.Parameters.AddWithValue("@Contacto", BEObj.contacto)
                 cmd.Parameters.AddWithValue("@Nit", BEObj.nit)
                 cmd.Parameters.AddWithValue("@tipo", BEObj.tipo)
                 dataAdapter.SelectCommand = cmd
 
                 ' StatusType is cleared before the command runs. If ExecuteReader then throws, the
-                ' exception is caught below and the object still reads as Nothing.
+                ' exception reaches the caller and the object still reads as Nothing.
                 BEObj.StatusType = ClientesDistribucion.Enumerator.StatusType.Nothing
                 ' The reader is closed at once so the connection can be disposed in Finally.
                 dr = cmd.ExecuteReader
@@ -59,9 +59,9 @@ Public Class DALCLientesDistribucion
 
 
         Catch ex As Exception
-
+            Throw
         Finally
-            ' This runs on success and after a caught exception, so the connection is released
+            ' This runs on success and after an exception, so the connection is released
             ' either way.
             conection.dispose()
 
@@ -69,7 +69,7 @@ Public Class DALCLientesDistribucion
     End Sub
 
     ''' <summary>
-    ''' Updates a customer through the ACTUALIZAR_CLIENTES_MOVIL stored procedure. Unlike Save, any
+    ''' Updates a customer through the ACTUALIZAR_CLIENTES_MOVIL stored procedure. As in Save, any
     ''' failure is rethrown to the caller.
     ''' </summary>
     Public Sub UpdateClientes(ByRef BEObj As ClientesDistribucion)
@@ -153,7 +153,7 @@ Public Class DALCLientesDistribucion
                 dataAdapter.SelectCommand = cmd
 
                 ' Cleared before execution, as in Save. A failure after this point leaves the
-                ' status at Nothing.
+                ' status at Nothing and reaches the caller.
                 BEObj.StatusType = Clientes.Enumerator.StatusType.Nothing
                 dr = cmd.ExecuteReader
                 dr.Dispose()
@@ -162,7 +162,7 @@ Public Class DALCLientesDistribucion
 
 
         Catch ex As Exception
-
+            Throw
         Finally
             conection.dispose()
 
@@ -173,10 +173,10 @@ Public Class DALCLientesDistribucion
     ''' exception occurs.
     ''' </summary>
     Public Function searchByNit(ByVal id As String) As Clientes
+        Dim conection As Conection = New Conection()
         Try
 
 
-            Dim conection As Conection = New Conection()
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
             Dim sqlquery_ As String
             Dim BEclie As Clientes = New Clientes()
@@ -222,6 +222,8 @@ Public Class DALCLientesDistribucion
             Return BEclie
         Catch ex As Exception
             Return Nothing
+        Finally
+            conection.dispose()
         End Try
     End Function
     ''' <summary>
@@ -229,9 +231,9 @@ Public Class DALCLientesDistribucion
     ''' empty list when none match and Nothing on any exception.
     ''' </summary>
     Public Function listAll() As List(Of ClientesDistribucion)
+        Dim conection As Conection = New Conection()
         Try
 
-            Dim conection As Conection = New Conection()
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
             Dim sqlquery_ As String
             Dim BEClient As List(Of ClientesDistribucion) = New List(Of ClientesDistribucion)
@@ -319,6 +321,8 @@ Public Class DALCLientesDistribucion
             Return BEClient
         Catch ex As Exception
             Return Nothing
+        Finally
+            conection.dispose()
         End Try
     End Function
 

@@ -6,8 +6,8 @@ Public Class DALCliente
 
     'SELECCIONAR CLIENTE
     Function SearchById(idCliente As String) As Cliente
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim BEVentas As New Cliente
@@ -47,6 +47,8 @@ Public Class DALCliente
         Catch ex As Exception
             Dim BEVentas As New Cliente
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 

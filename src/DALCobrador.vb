@@ -110,8 +110,8 @@ Public Class DALCobrador
     ''' imei, only the first row returned is used. Returns Nothing when none is found or on failure.
     ''' </summary>
     Function SearchById(imei As String) As Cobrador
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim BEVentas As New Cobrador
@@ -149,6 +149,8 @@ Public Class DALCobrador
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 
@@ -157,8 +159,8 @@ Public Class DALCobrador
     ''' first when a collector has several is up to the database.
     ''' </summary>
     Function SearchByIdCobrador(id As String) As Cobrador
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim BEVentas As New Cobrador
@@ -194,6 +196,8 @@ Public Class DALCobrador
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 

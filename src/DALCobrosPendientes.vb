@@ -54,6 +54,7 @@ Public Class DALCobrosPendientes
             End If
 
         Catch ex As Exception
+            Throw
         Finally
             objConnection.dispose()
         End Try
@@ -87,7 +88,7 @@ Public Class DALCobrosPendientes
 
             ' BETWEEN includes both ends. A finalDate holding only a day compares as that day's
             ' 00:00:00, so later rows that day fall outside the range.
-            str = " Select  ve.*  FROM tbldetcobrospendientes ve  inner join tblcobrospendientes tcp on tcp.IdRegistro= ve.IdRegistro  where ve.fecha between @initDate and @finalDate and tcp.idCobrador in (" & String.Join(",", idParams) & ")"
+            str = " Select  ve.*  FROM tbldetcobrospendientes ve  inner join tblcobrospendientes tcp on tcp.IdRegistro= ve.IdRegistro  where ve.fecha between @initDate and @finalDate and tcp.idCobrador in (" & If(idParams.Count > 0, String.Join(",", idParams), "NULL") & ")"
 
             comm.Connection = objConnection.conexion
             comm.CommandText = str

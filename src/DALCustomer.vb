@@ -12,8 +12,8 @@ Public Class DALCustomer
     ''' "IN ()", which MySQL rejects, so the call returns Nothing.
     ''' </summary>
     Public Function ListCustomers(idTipoCliente As String) As List(Of Customer)
+        Dim oConectar As New Conection
         Try
-            Dim oConectar As New Conection
 
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
@@ -69,6 +69,8 @@ Public Class DALCustomer
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConectar.dispose()
         End Try
     End Function
 

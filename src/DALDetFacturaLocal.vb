@@ -10,8 +10,8 @@ Public Class DALDetFacturaLocal
     ''' </summary>
     Function ListAllByFactura(idFactura As Long) As List(Of DetFacturaLocal)
 
+        Dim connection As New Conection
         Try
-            Dim connection As New Conection
             Dim dataAdapter As New MySqlDataAdapter
             Dim sql As String
             Dim lst As New List(Of DetFacturaLocal)
@@ -56,6 +56,8 @@ Public Class DALDetFacturaLocal
             Return lst
         Catch ex As Exception
             Return Nothing
+        Finally
+            connection.dispose()
         End Try
     End Function
 

@@ -5,8 +5,7 @@ Public Class DALDetPedidoFood
 
     ''' <summary>
     ''' Writes one line item according to BEObj.StatusType; only Add and Update execute a statement.
-    ''' Every error is caught here and not reported, so the caller cannot tell whether the row was
-    ''' written.
+    ''' Update sets the Estado of the line's order to the line's Estado. Errors reach the caller.
     ''' </summary>
     Sub Save(ByRef BEObj As detPedidoFood)
         Dim sql As String = ""
@@ -34,8 +33,8 @@ Public Class DALDetPedidoFood
                 With comando
                     .Connection = Conn.conexion
                     .CommandText = query
-                    .Parameters.AddWithValue("@p0", BEObj.IdPedido)
-                    .Parameters.AddWithValue("@p1", BEObj.IdProducto)
+                    .Parameters.AddWithValue("@p0", BEObj.Estado)
+                    .Parameters.AddWithValue("@p1", BEObj.IdPedido)
                 End With
                 adaptador.SelectCommand = comando
 
@@ -74,7 +73,7 @@ Public Class DALDetPedidoFood
             End If
 
         Catch ex As Exception
-
+            Throw
         Finally
 
             Conn.dispose()
@@ -87,8 +86,8 @@ Public Class DALDetPedidoFood
     ''' order comes back. Returns Nothing when the order has no lines or any read fails.
     ''' </summary>
     Function SearchById(id As Long) As detPedidoFood
+        Dim Conn = New Conection()
         Try
-            Dim Conn = New Conection()
             Dim adaptador As New MySqlDataAdapter
 #Region "QUERY"
             Dim retorno As New detPedidoFood
@@ -126,6 +125,8 @@ Public Class DALDetPedidoFood
         Catch ex As Exception
             Return Nothing
 
+        Finally
+            Conn.dispose()
         End Try
     End Function
 

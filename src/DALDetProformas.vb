@@ -20,19 +20,14 @@ Public Class DALDetProformas
                 "VALUES(null,@IdProforma, @IdProducto,@Enviado,@Recibido,@Diferencia, @Precio, @Descuento, @SubTotal )"
 
         ElseIf BEObj.StatusType = Enumerator.StatusType.Update Then
-            sql = "UPDATE Sale.PsOrder SET" &
-                    " OriginOrderId=@OriginOrderId,TypeIdc = @TypeIdc , CustomerLocalId = @CustomerLocalId ,TemplateCustomerId=@TemplateCustomerId," &
-                    " CreateTypeIdc = @CreateTypeIdc ," &
-                    " StateIdc = @StateIdc , CreateUserId = @CreateUserId ," &
-                    " UserId = @UserId , Code = @Code ," &
-                    " CreateDate = @CreateDate , DeliveryDate = @DeliveryDate , " &
-                    " Observation = @Observation,ProcessedDate = @ProcessedDate,DateDelivered=@DateDelivered,ProcessDateUserId=@ProcessDateUserId,DateDeliveredUserId=@DateDeliveredUserId,UpdateDate=@UpdateDate " &
-                    " WHERE Id = @Id"
+            sql = "UPDATE tbldetproformas SET" &
+                    " Enviado = @Enviado, Recibido = @Recibido, Diferencia = @Diferencia, Precio = @Precio, Descuento = @Descuento, SubTotal = @SubTotal" &
+                    " WHERE IdProforma = @IdProforma AND IdProducto = @IdProducto"
 
         ElseIf BEObj.StatusType = Enumerator.StatusType.Delete Then
 
-            sql = "DELETE FROM Sale.PsOrder" &
-                    " WHERE Id = @Id"
+            sql = "DELETE FROM tbldetproformas" &
+                    " WHERE IdProforma = @IdProforma AND IdProducto = @IdProducto"
         End If
 
         Dim connection As New Conection

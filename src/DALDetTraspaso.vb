@@ -6,7 +6,7 @@ Imports MySql.Data.MySqlClient
 Public Class DALDetTraspaso
     ''' <summary>
     ''' Only the Edit status runs a command. It calls CONSOLIDARTRASPASOEDITORIAL with the transfer
-    ''' id and user id, and any exception is caught without reaching the caller.
+    ''' id and user id, and any exception reaches the caller.
     ''' </summary>
     Public Sub Save(ByRef BEObj As Traspaso)
         Dim sqlquery_ As String = ""
@@ -49,7 +49,7 @@ Public Class DALDetTraspaso
 
 
         Catch ex As Exception
-
+            Throw
         Finally
             conection.dispose()
 

@@ -10,8 +10,8 @@ Imports SytaTra.Helper.HDatas
 Public Class DALDetailOrderMobile
 
     ''' <summary>
-    ''' Only NewRegister has a statement whose placeholders match the arguments built below. A state
-    ''' of NoChanged skips the database entirely.
+    ''' NewRegister inserts the line; Modify and Delete change or remove the line whose Id is
+    ''' IdDetPedidoMobil. A state of NoChanged skips the database entirely.
     ''' </summary>
     Public Sub Save(ByRef BEObj As DetOrderMobile)
         Dim sql As String = ""
@@ -24,15 +24,15 @@ Public Class DALDetailOrderMobile
         ElseIf (BEObj.StatusType = Enumerator.StatusType.Modify) Then
 
             sql = "UPDATE tbldetpedidosmobil" &
-                  " SET OriginOrderId=@OriginOrderId,TypeIdc = @TypeIdc , CustomerLocalId = @CustomerLocalId ,TemplateCustomerId=@TemplateCustomerId, CreateTypeIdc = @CreateTypeIdc , StateIdc = @StateIdc , CreateUserId = @CreateUserId , UserId = @UserId , Code = @Code , CreateDate = @CreateDate , DeliveryDate = @DeliveryDate , Observation = @Observation,ProcessedDate = @ProcessedDate,DateDelivered=@DateDelivered,ProcessDateUserId=@ProcessDateUserId,DateDeliveredUserId=@DateDeliveredUserId,UpdateDate=@UpdateDate " &
+                  " SET IdPedido = @IdPedido, IdProducto = @IdProducto, Cantidad = @Cantidad, Precio = @Precio, SubTotal = @SubTotal " &
                   " WHERE Id = @Id"
         ElseIf (BEObj.StatusType = Enumerator.StatusType.Delete) Then
 
-            sql = "DELETE FROM Sale.PsOrder WHERE Id = @Id"
+            sql = "DELETE FROM tbldetpedidosmobil WHERE Id = @Id"
         End If
 
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
 
             Dim da As New MySqlDataAdapter
             Dim cmd As New MySqlCommand
@@ -46,6 +46,11 @@ Public Class DALDetailOrderMobile
                                                       String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.00}", BEObj.SubTotal)
                                                       )
                 cmd.Parameters.AddWithValue("@IdProducto", BEObj.IdProducto)
+                cmd.Parameters.AddWithValue("@IdPedido", BEObj.IdPedido)
+                cmd.Parameters.AddWithValue("@Cantidad", BEObj.Cantidad)
+                cmd.Parameters.AddWithValue("@Precio", BEObj.Precio)
+                cmd.Parameters.AddWithValue("@SubTotal", BEObj.SubTotal)
+                cmd.Parameters.AddWithValue("@Id", BEObj.IdDetPedidoMobil)
                 cmd.Connection = conexion.conexion
 
 
@@ -64,7 +69,9 @@ Public Class DALDetailOrderMobile
 
 
         Catch ex As Exception
-
+            Throw
+        Finally
+            conexion.dispose()
         End Try
     End Sub
 
@@ -74,8 +81,8 @@ Public Class DALDetailOrderMobile
     ''' mismatch ends in Nothing, as does a missing row.
     ''' </summary>
     Public Function SearchById(ByVal id As String) As DetOrderMobile
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
             Dim da As New MySqlDataAdapter
             Dim sql As String
             Dim Be As New Entities.DetOrderMobile
@@ -91,7 +98,7 @@ Public Class DALDetailOrderMobile
                 Be.IdPedido = CType(dr.GetString(1), Long)
                 Be.IdProducto = dr.GetString(2)
                 Be.Cantidad = dr.GetDecimal(3)
-                Be.Precio = dr.GetInt32(4)
+                Be.Precio = dr.GetDecimal(4)
                 Be.SubTotal = dr.GetDecimal(5)
             Else
                 Return Nothing
@@ -101,6 +108,8 @@ Public Class DALDetailOrderMobile
             Return Be
         Catch ex As Exception
             Return Nothing
+        Finally
+            conexion.dispose()
         End Try
 
     End Function

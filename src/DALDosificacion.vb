@@ -32,8 +32,10 @@ Public Class DALDosificacion
         Catch ex As Exception
             Throw ex
         Finally
-            dr.Dispose()
-            dr.Close()
+            If dr IsNot Nothing Then
+                dr.Dispose()
+                dr.Close()
+            End If
             conexion.dispose()
         End Try
 
@@ -118,8 +120,10 @@ Public Class DALDosificacion
         Catch ex As Exception
             Be = Nothing
         Finally
-            dr.Close()
-            dr.Dispose()
+            If dr IsNot Nothing Then
+                dr.Close()
+                dr.Dispose()
+            End If
             conexion.dispose()
         End Try
 

@@ -91,7 +91,7 @@ Public Class DALEnvioFood
 
 
         Catch ex As Exception
-
+            Throw
         Finally
 
             ' The connection is disposed here whether the save succeeded or threw.
@@ -104,8 +104,8 @@ Public Class DALEnvioFood
     ''' default values.
     ''' </summary>
     Public Function SearchById(ByVal id As String) As EnvioFood
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
             Dim da As New MySqlDataAdapter
             Dim sql As String
             Dim Be As New Entities.EnvioFood
@@ -154,6 +154,8 @@ Public Class DALEnvioFood
             Return Be
         Catch ex As Exception
             Return Nothing
+        Finally
+            conexion.dispose()
         End Try
 
     End Function
@@ -163,8 +165,8 @@ Public Class DALEnvioFood
     ''' match, and Nothing on error.
     ''' </summary>
     Public Function ListEnvioFood(ByVal idVendedor As String) As List(Of EnvioFood)
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
             Dim da As New MySqlDataAdapter
             Dim sql As String
             Dim lista As New List(Of Entities.EnvioFood)
@@ -215,6 +217,8 @@ Public Class DALEnvioFood
             Return lista
         Catch ex As Exception
             Return Nothing
+        Finally
+            conexion.dispose()
         End Try
 
     End Function

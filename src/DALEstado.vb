@@ -9,8 +9,8 @@ Public Class DALEstado
     ''' Nothing, so callers must handle both.
     ''' </summary>
     Function ListAll() As List(Of Estado)
+        Dim connection As New Conection
         Try
-            Dim connection As New Conection
                 Dim dataAdapter As New MySqlDataAdapter
             Dim sql As String
             Dim lst As New List(Of Estado)
@@ -42,6 +42,8 @@ Public Class DALEstado
             Return lst
         Catch ex As Exception
             Return Nothing
+        Finally
+            connection.dispose()
         End Try
         End Function
 

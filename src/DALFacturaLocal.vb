@@ -12,8 +12,8 @@ Public Class DALFacturaLocal
     ''' must check for Nothing as well as for an empty list.
     ''' </summary>
     Public Function ListAll() As List(Of FacturaLocal)
+        Dim conection As Conection = New Conection
         Try
-            Dim conection As Conection = New Conection
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
 
             Dim SQLString
@@ -73,6 +73,8 @@ Public Class DALFacturaLocal
             Return BEList
         Catch ex As Exception
             Return Nothing
+        Finally
+            conection.dispose()
         End Try
     End Function
 

@@ -8,8 +8,8 @@ Public Class DALGrupoCliente
     ''' Returns every client group. An empty table gives an empty list, and any error gives Nothing.
     ''' </summary>
     Function ListAll() As List(Of GrupoCliente)
+        Dim connection As New Conection
         Try
-            Dim connection As New Conection
             Dim dataAdapter As New MySqlDataAdapter
             Dim sql As String
             Dim lst As New List(Of GrupoCliente)
@@ -40,6 +40,8 @@ Public Class DALGrupoCliente
             Return lst
         Catch ex As Exception
             Return Nothing
+        Finally
+            connection.dispose()
         End Try
     End Function
 

@@ -6,8 +6,8 @@ Public Class DALGrupoLocal
     ''' column is NULL.
     ''' </summary>
     Function ListAll() As List(Of GrupoLocal)
+        Dim Conn = New Conection()
         Try
-            Dim Conn = New Conection()
             Dim adaptador As New MySqlDataAdapter
 #Region "QUERY"
             Dim llista As New List(Of GrupoLocal)
@@ -38,6 +38,8 @@ Public Class DALGrupoLocal
         Catch ex As Exception
             Return Nothing
 
+        Finally
+            Conn.dispose()
         End Try
     End Function
 

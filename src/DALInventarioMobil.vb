@@ -55,8 +55,8 @@ Public Class DALInventarioMobil
     ''' Returns the highest IdRegistro, or 0 when any error occurs.
     ''' </summary>
     Public Function FindMaxId() As Int64
+        Dim conection As Conection = New Conection
         Try
-            Dim conection As Conection = New Conection
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
 
 
@@ -86,6 +86,8 @@ Public Class DALInventarioMobil
             Return maxId
         Catch ex As Exception
             Return 0
+        Finally
+            conection.dispose()
         End Try
     End Function
 

@@ -70,8 +70,9 @@ Public Class DALMCobrosPendientes
             End If
 
         Catch ex As Exception
+            Throw
         Finally
-            ' Runs on success, on a swallowed exception and when no branch ran. For DeleteItem and
+            ' Runs on success, on a rethrown exception and when no branch ran. For DeleteItem and
             ' getItem no command is executed.
             objConnection.dispose()
         End Try
@@ -84,9 +85,9 @@ Public Class DALMCobrosPendientes
     ''' </summary>
     Public Function SearchByCobrador(ByVal idCobrador As String) As MCobrosPendientes
 
+        Dim objConnection As New Conection
         Try
 
-            Dim objConnection As New Conection
             Dim data As New MySqlDataAdapter
             Dim str As String
 
@@ -132,6 +133,8 @@ Public Class DALMCobrosPendientes
         Catch ex As Exception
 
             Return Nothing
+        Finally
+            objConnection.dispose()
         End Try
 
     End Function
@@ -142,9 +145,9 @@ Public Class DALMCobrosPendientes
     ''' </summary>
     Public Function SearchById(ByVal idCobrador As Long) As MCobrosPendientes
 
+        Dim objConnection As New Conection
         Try
 
-            Dim objConnection As New Conection
             Dim data As New MySqlDataAdapter
             Dim str As String
 
@@ -187,6 +190,8 @@ Public Class DALMCobrosPendientes
         Catch ex As Exception
 
             Return Nothing
+        Finally
+            objConnection.dispose()
         End Try
 
     End Function

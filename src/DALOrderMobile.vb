@@ -28,14 +28,13 @@ Public Class DALOrderMobile
                 "VALUES(null,@IdTipoPago, @FechaPedido, @FechaPago,@Total, @Cliente, @Direccion, @Latitud, @Longitud, @Estado, @IdUsuario, now() )"
         ElseIf BEObj.StatusType = Enumerator.StatusType.Edit Then
             strSQL =
-                    "UPDATE Sale.PsOrder SET " +
-            "OriginOrderId=@OriginOrderId,TypeIdc = @TypeIdc , CustomerLocalId = @CustomerLocalId ,TemplateCustomerId=@TemplateCustomerId, CreateTypeIdc = @CreateTypeIdc , " +
-            "StateIdc = @StateIdc , CreateUserId = @CreateUserId , UserId = @UserId , Code = @Code , CreateDate = @CreateDate , DeliveryDate = @DeliveryDate , " +
-            "Observation = @Observation,ProcessedDate = @ProcessedDate,DateDelivered=@DateDelivered,ProcessDateUserId=@ProcessDateUserId,DateDeliveredUserId=@DateDeliveredUserId,UpdateDate=@UpdateDate  " +
-            "WHERE Id = @Id"
+                    "UPDATE tblpedidosmobil SET " +
+            "IdTipoPago = @IdTipoPago, FechaPedido = @FechaPedido, FechaPago = @FechaPago, Total = @Total, Cliente = @Cliente, " +
+            "Direccion = @Direccion, Latitud = @Latitud, Longitud = @Longitud, IdUsuario = @IdUsuario " +
+            "WHERE IdPedido = @Id"
         ElseIf BEObj.StatusType = Enumerator.StatusType.Delete Then
             strSQL =
-            "DELETE FROM Sale.PsOrder WHERE Id = @Id"
+            "DELETE FROM tblpedidosmobil WHERE IdPedido = @Id"
         End If
 
         Dim oConectar As New Conection
@@ -64,9 +63,10 @@ Public Class DALOrderMobile
                 ' Estado is always saved as 1, whatever the object holds.
                 comando.Parameters.AddWithValue("@Estado", 1)
                 comando.Parameters.AddWithValue("@IdUsuario", BEObj.IdUsuario)
+                comando.Parameters.AddWithValue("@Id", BEObj.IdPedido)
                 adapter.SelectCommand = comando
                 ' This is set before the statement runs, so the caller's object reads Read even if
-                ' execution throws. Errors are only logged, not rethrown.
+                ' execution throws. Errors are logged and rethrown.
                 BEObj.StatusType = Enumerator.StatusType.Read
                 Dim oReader As MySqlDataReader
                 ' The reader is opened only to run the statement. No rows are expected.
@@ -77,6 +77,7 @@ Public Class DALOrderMobile
 
         Catch ex As Exception
             Log.Error(ex.ToString)
+            Throw
         Finally
             ' Runs on every path, including after a logged error.
             oConectar.dispose()
@@ -89,8 +90,8 @@ Public Class DALOrderMobile
     ''' table's column order must match the indexes below.
     ''' </summary>
     Public Function SearchById(id As String) As OrderMobile
+        Dim oConectar As New Conection
         Try
-            Dim oConectar As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
             Dim oOrderMobile As New OrderMobile
@@ -130,6 +131,8 @@ Public Class DALOrderMobile
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConectar.dispose()
         End Try
 
     End Function

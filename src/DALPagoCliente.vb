@@ -118,8 +118,10 @@ Public Class DALPagoCliente
         Catch ex As Exception
             Return Nothing
         Finally
-            dr.Dispose()
-            dr.Close()
+            If dr IsNot Nothing Then
+                dr.Dispose()
+                dr.Close()
+            End If
             conexion.dispose()
         End Try
         Return lista

@@ -13,8 +13,8 @@ Public Class DALPauroCobros
     ''' the two apart.
     ''' </summary>
     Function ListPedidoFood(idCobrador As String, idgestion As Integer) As List(Of PauroCobros)
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim lista As New List(Of PauroCobros)
@@ -86,6 +86,8 @@ Public Class DALPauroCobros
         Catch ex As Exception
 
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 

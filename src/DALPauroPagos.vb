@@ -13,8 +13,8 @@ Public Class DALPauroPagos
     ''' collector. Rows come newest collection first, by idCobro. Returns Nothing on failure.
     ''' </summary>
     Function ListPauroPagos(idCobrador As String, idgestion As Integer, idSucursal As String) As List(Of PauroPagos)
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim lista As New List(Of PauroPagos)
@@ -66,6 +66,8 @@ Public Class DALPauroPagos
         Catch ex As Exception
 
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 

@@ -5,7 +5,7 @@ Public Class DALPedidoFood
 
     ''' <summary>
     ''' Writes an order header according to BEObj.StatusType; only Add and Update execute. Errors
-    ''' are caught and not reported. StatusType is reset to NoAction before executing, so it reads
+    ''' reach the caller. StatusType is reset to NoAction before executing, so it reads
     ''' NoAction even after a failed write.
     ''' </summary>
     Sub Save(ByRef BEObj As PedidoFood)
@@ -74,7 +74,7 @@ Public Class DALPedidoFood
             End If
 
         Catch ex As Exception
-
+            Throw
         Finally
 
             Conn.dispose()
@@ -84,7 +84,7 @@ Public Class DALPedidoFood
 
     ''' <summary>
     ''' Inserts the header through INSERTAR_PEDIDOFOOD and writes the id it returns back into
-    ''' BEObj.IdPedido. Unlike Save, errors are rethrown to the caller. No amount is passed, and
+    ''' BEObj.IdPedido. As in Save, errors are rethrown to the caller. No amount is passed, and
     ''' IdTipo is fixed at 1 as in Save.
     ''' </summary>
     Sub InsertPedidoFood(ByRef BEObj As PedidoFood)
@@ -168,7 +168,7 @@ Public Class DALPedidoFood
     End Sub
     ''' <summary>
     ''' Performs the same insert as InsertDetPedidoFood, but through a CALL statement in the command
-    ''' text. Errors here are caught and not reported.
+    ''' text. Errors reach the caller.
     ''' </summary>
     Sub calldetpedidofood(ByRef idPedidoFood As Long, idProducto As Long, cantidad As Decimal, precio As Decimal, descripcion As String)
 
@@ -201,6 +201,7 @@ Public Class DALPedidoFood
             dr.Dispose()
             dr.Close()
         Catch ex As Exception
+            Throw
         Finally
             Conn.dispose()
         End Try
@@ -212,8 +213,8 @@ Public Class DALPedidoFood
     ''' items are not loaded.
     ''' </summary>
     Function SearchById(id As Integer) As PedidoFood
+        Dim Conn = New Conection()
         Try
-            Dim Conn = New Conection()
             Dim adaptador As New MySqlDataAdapter
 #Region "QUERY"
             Dim retorno As New PedidoFood
@@ -232,7 +233,7 @@ Public Class DALPedidoFood
             If dr.Read() Then
 
                 retorno.IdPedido = dr.GetString(0)
-                If Not dr.IsDBNull(1) Then retorno.Nit = dr.GetInt32(1)
+                If Not dr.IsDBNull(1) Then retorno.Nit = dr.GetString(1)
                 If Not dr.IsDBNull(2) Then retorno.Nombre = dr.GetString(2)
                 If Not dr.IsDBNull(3) Then retorno.Descripcion = dr.GetString(3)
                 If Not dr.IsDBNull(4) Then retorno.Fecha = dr.GetDateTime(4)
@@ -249,6 +250,8 @@ Public Class DALPedidoFood
         Catch ex As Exception
             Return Nothing
 
+        Finally
+            Conn.dispose()
         End Try
     End Function
 
@@ -284,7 +287,7 @@ Public Class DALPedidoFood
                 Dim retorno As New PedidoFood
 
                 retorno.IdPedido = dr.GetString(0)
-                If Not dr.IsDBNull(1) Then retorno.Nit = dr.GetInt32(1)
+                If Not dr.IsDBNull(1) Then retorno.Nit = dr.GetString(1)
                 If Not dr.IsDBNull(2) Then retorno.Nombre = dr.GetString(2)
                 If Not dr.IsDBNull(3) Then retorno.Descripcion = dr.GetString(3)
                 If Not dr.IsDBNull(4) Then retorno.Fecha = dr.GetDateTime(4)
@@ -402,8 +405,8 @@ Public Class DALPedidoFood
     ''' fails.
     ''' </summary>
     Function FindMaxId() As Long
+        Dim Conn = New Conection()
         Try
-            Dim Conn = New Conection()
             Dim adaptador As New MySqlDataAdapter
 #Region "QUERY"
             Dim llista As New OrderMobile
@@ -433,6 +436,8 @@ Public Class DALPedidoFood
         Catch ex As Exception
             Return Nothing
 
+        Finally
+            Conn.dispose()
         End Try
     End Function
 

@@ -13,7 +13,7 @@ Public Class DALPedidoMovil
         If BEObj.StatusType = Enumerator.StatusType.Create Then
             StrSql = "INSERT INTO tblpedidosmobil (IdPedido,IdAlmacen,IdCliente,IdVendedor,IdSucursal," &
             "Nit,Nombre,fecha,NroDoc,Monto,Latitud,Longitud,Estado,IdUsuario,IdFecha,IdFactura,IdDosificacion,Tipo,Anticipo,Descuento,Saldo,IdMotivo,Descripcion,FecEnt,IdTipoVenta,Costo,Volumen,Peso,Bulto)" &
-            "VALUES(null,'{0}', '{1}','{2}','{3}','{4}', '{5}', '{6}', '{7}', {8},'{9}', '{10}', {11},'{12}',now(),{13},{14},{15},{16},{17},{18},{19},'{20}','{21}','{22}',{23},{24},{25},{26} )"
+            "VALUES(null,@IdAlmacen,@IdCliente,@IdVendedor,@IdSucursal,@Nit,@Nombre,@fecha,@NroDoc,@Monto,@Latitud,@Longitud,@Estado,@IdUsuario,now(),@IdFactura,@IdDosificacion,@Tipo,@Anticipo,@Descuento,@Saldo,@IdMotivo,@Descripcion,@FecEnt,@IdTipoVenta,@Costo,@Volumen,@Peso,@Bulto )"
 
         ElseIf BEObj.StatusType = Enumerator.StatusType.Update Then
 
@@ -56,38 +56,37 @@ Public Class DALPedidoMovil
             If BEObj.StatusType = Enumerator.StatusType.Create Then
 
 
-                Dim sql As String = String.Format(StrSql, 'estado = 1 ok - 2 anulado session
-                                                  BEObj.IdAlmacen,
-                                                  BEObj.IdCliente,
-                                                  BEObj.IdVendedor,
-                                                  BEObj.IdSucursal,
-                                                  MySqlHelper.EscapeString(If(BEObj.Nit, "")),
-                                                  MySqlHelper.EscapeString(If(BEObj.nombre, "")),
-                                                  Format(BEObj.fecha, "yyyy/MM/dd HH:mm"),
-                                                  BEObj.NroDoc,
-                                                  Replace(BEObj.Monto, ",", "."),
-                                                  MySqlHelper.EscapeString(If(BEObj.latitud, "")),
-                                                  MySqlHelper.EscapeString(If(BEObj.longitud, "")),
-                                                  BEObj.estado,
-                                                  objParametro.IdUsuario, 'reservado 1 disponible para hora local
-                                                  BEObj.IdFactura,
-                                                  BEObj.IdDosificacion,
-                                                  BEObj.tipo,
-                                                  Replace(BEObj.Anticipo, ",", "."),
-                                                  Replace(BEObj.Descuento, ",", "."),
-                                                  Replace(BEObj.Saldo, ",", "."),
-                                                  IIf(BEObj.IdMotivo > 0, BEObj.IdMotivo, "'NULL'"),
-                                                  MySqlHelper.EscapeString(If(BEObj.Descripcion, "")),
-                                                  Format(BEObj.FecEnt, "yyyy/MM/dd HH:mm"),
-                                                  BEObj.IdTipoVenta,
-                                                  Replace(BEObj.Costo, ",", "."),
-                                                  Replace(BEObj.Volumen, ",", "."),
-                                                  Replace(BEObj.Peso, ",", "."),
-                                                  Replace(BEObj.Bulto, ",", ".")
-                                                 )
+                'estado = 1 ok - 2 anulado session
+                cmd.Parameters.AddWithValue("@IdAlmacen", BEObj.IdAlmacen)
+                cmd.Parameters.AddWithValue("@IdCliente", BEObj.IdCliente)
+                cmd.Parameters.AddWithValue("@IdVendedor", BEObj.IdVendedor)
+                cmd.Parameters.AddWithValue("@IdSucursal", BEObj.IdSucursal)
+                cmd.Parameters.AddWithValue("@Nit", If(BEObj.Nit, ""))
+                cmd.Parameters.AddWithValue("@Nombre", If(BEObj.nombre, ""))
+                cmd.Parameters.AddWithValue("@fecha", Format(BEObj.fecha, "yyyy/MM/dd HH:mm"))
+                cmd.Parameters.AddWithValue("@NroDoc", BEObj.NroDoc)
+                cmd.Parameters.AddWithValue("@Monto", Replace(BEObj.Monto, ",", "."))
+                cmd.Parameters.AddWithValue("@Latitud", If(BEObj.latitud, ""))
+                cmd.Parameters.AddWithValue("@Longitud", If(BEObj.longitud, ""))
+                cmd.Parameters.AddWithValue("@Estado", BEObj.estado)
+                cmd.Parameters.AddWithValue("@IdUsuario", objParametro.IdUsuario) 'reservado 1 disponible para hora local
+                cmd.Parameters.AddWithValue("@IdFactura", BEObj.IdFactura)
+                cmd.Parameters.AddWithValue("@IdDosificacion", BEObj.IdDosificacion)
+                cmd.Parameters.AddWithValue("@Tipo", BEObj.tipo)
+                cmd.Parameters.AddWithValue("@Anticipo", Replace(BEObj.Anticipo, ",", "."))
+                cmd.Parameters.AddWithValue("@Descuento", Replace(BEObj.Descuento, ",", "."))
+                cmd.Parameters.AddWithValue("@Saldo", Replace(BEObj.Saldo, ",", "."))
+                cmd.Parameters.AddWithValue("@IdMotivo", IIf(BEObj.IdMotivo > 0, BEObj.IdMotivo, DBNull.Value))
+                cmd.Parameters.AddWithValue("@Descripcion", If(BEObj.Descripcion, ""))
+                cmd.Parameters.AddWithValue("@FecEnt", Format(BEObj.FecEnt, "yyyy/MM/dd HH:mm"))
+                cmd.Parameters.AddWithValue("@IdTipoVenta", BEObj.IdTipoVenta)
+                cmd.Parameters.AddWithValue("@Costo", Replace(BEObj.Costo, ",", "."))
+                cmd.Parameters.AddWithValue("@Volumen", Replace(BEObj.Volumen, ",", "."))
+                cmd.Parameters.AddWithValue("@Peso", Replace(BEObj.Peso, ",", "."))
+                cmd.Parameters.AddWithValue("@Bulto", Replace(BEObj.Bulto, ",", "."))
 
                 cmd.Connection = conx.conexion
-                cmd.CommandText = sql
+                cmd.CommandText = StrSql
                 dad.SelectCommand = cmd
                 readerT = cmd.ExecuteReader()
             End If
@@ -346,17 +345,16 @@ Public Class DALPedidoMovil
             Dim dad As MySqlDataAdapter = New MySqlDataAdapter()
             Dim SqlStr As String
             Dim rows As New List(Of PedidoMovil)
+            Dim oCmd As MySqlCommand = New MySqlCommand()
             Dim sqlVenIds As String = ""
             If vendedoresIds.Length > 0 Then
-                sqlVenIds = " and IdEnvio in (@idEnvio)"
+                sqlVenIds = " and IdEnvio in (" & AddInParameters(oCmd, "env", vendedoresIds) & ")"
             End If
 
             SqlStr = " SELECT IdPedido,IdSucursal,IdAlmacen,IdVendedor,IdCliente,IdFactura,IdDosificacion,Tipo,Nit,Nombre,fecha,NroDoc,Monto,Anticipo,Descuento,Saldo,Latitud,Longitud,Estado,IdMotivo,IdEnvio,Descripcion,FecEnt,peso,bulto" &
             " FROM tblpedidosmobil where estado = 32 and fecha between @initDate and @finalDate " & sqlVenIds
-            Dim oCmd As MySqlCommand = New MySqlCommand()
             oCmd.Connection = conx.conexion
             oCmd.CommandText = SqlStr
-            oCmd.Parameters.AddWithValue("@idEnvio", vendedoresIds)
             oCmd.Parameters.AddWithValue("@initDate", initDate)
             oCmd.Parameters.AddWithValue("@finalDate", finalDate)
             dad.SelectCommand = oCmd
@@ -683,14 +681,13 @@ Public Class DALPedidoMovil
             Dim dad As MySqlDataAdapter = New MySqlDataAdapter()
             Dim rows As New List(Of PedidoMovil)
             Dim SqlStr As String
+            Dim oCmd As MySqlCommand = New MySqlCommand()
 
             SqlStr = " SELECT  IdPedido,IdSucursal,IdAlmacen,IdVendedor,IdCliente,IdFactura,IdDosificacion,Tipo,Nit,Nombre,fecha,NroDoc,Monto,Anticipo,Descuento,Saldo,Latitud,Longitud,Estado,IdMotivo,IdEnvio,IdEntrega,Descripcion,FecEnt,Costo,Volumen,IdTipoVenta,peso,bulto" &
-            " FROM tblpedidosmobil where IdCliente in (@ids)  and Estado =" & 2 & " and tipo = @tipo order by fecha desc limit 1"
+            " FROM tblpedidosmobil where IdCliente in (" & AddInParameters(oCmd, "ids", ids) & ")  and Estado =" & 2 & " and tipo = @tipo order by fecha desc limit 1"
 
-            Dim oCmd As MySqlCommand = New MySqlCommand()
             oCmd.Connection = conx.conexion
             oCmd.CommandText = SqlStr
-            oCmd.Parameters.AddWithValue("@ids", ids)
             oCmd.Parameters.AddWithValue("@tipo", tipo)
             dad.SelectCommand = oCmd
             reader = oCmd.ExecuteReader()

@@ -17,9 +17,9 @@ Public Class DALPedidoMovilDrararen
             ' and IdFecha takes the server's now().
             strCommand = "INSERT INTO tblpedidosmobil (IdPedido,IdTipoPago,FechaPedido,FechaPago,Total,Cliente,Direccion,Latitud,Longitud,Estado,IdUsuario,IdFecha)VALUES(null,@tipoPago, '{1}', '{2}',{3}, @cliente, @direccion, {6}, {7}, {8}, @IdUsuario, now() )"
         ElseIf BEObj.StatusType = Enumerator.StatusType.UpdateItem Then
-            strCommand = "UPDATE Sale.PsOrder SET OriginOrderId=@OriginOrderId,TypeIdc = @TypeIdc , CustomerLocalId = @CustomerLocalId ,TemplateCustomerId=@TemplateCustomerId, CreateTypeIdc = @CreateTypeIdc , StateIdc = @StateIdc , CreateUserId = @CreateUserId , UserId = @UserId , Code = @Code , CreateDate = @CreateDate , DeliveryDate = @DeliveryDate , Observation = @Observation,ProcessedDate = @ProcessedDate,DateDelivered=@DateDelivered,ProcessDateUserId=@ProcessDateUserId,DateDeliveredUserId=@DateDeliveredUserId,UpdateDate=@UpdateDate  WHERE Id = @Id"
+            strCommand = "UPDATE tblpedidosmobil SET IdTipoPago = @tipoPago, FechaPedido = @fechaPedido, FechaPago = @fechaPago, Total = @total, Cliente = @cliente, Direccion = @direccion, Latitud = @Latitud, Longitud = @Longitud, IdUsuario = @IdUsuario WHERE IdPedido = @Id"
         ElseIf BEObj.StatusType = Enumerator.StatusType.DeleteItem Then
-            strCommand = "DELETE FROM Sale.PsOrder WHERE Id = @Id"
+            strCommand = "DELETE FROM tblpedidosmobil WHERE IdPedido = @Id"
         End If
 
         Dim objConnection As New Conection
@@ -33,7 +33,7 @@ Public Class DALPedidoMovilDrararen
             ' repeated Save of the same object a no-op.
             If (BEObj.StatusType <> Enumerator.StatusType.getItem) Then
 
-                Dim str As String = String.Format(strCommand, BEObj.tipoPago, Format(BEObj.fechaPedido, "yyyy/MM/dd HH:mm"), Format(BEObj.fechaPago, "yyyy/MM/dd HH:mm"),
+                Dim str As String = String.Format(CultureInfo.InvariantCulture, strCommand, BEObj.tipoPago, Format(BEObj.fechaPedido, "yyyy/MM/dd HH:mm"), Format(BEObj.fechaPago, "yyyy/MM/dd HH:mm"),
                                                   String.Format(CultureInfo.InvariantCulture, "{0:0.00}", BEObj.total), BEObj.cliente, BEObj.direccion, BEObj.Latitud, BEObj.Longitud, 1, BEObj.IdUsuario)
                 comm.Connection = objConnection.conexion
                 comm.CommandText = str
@@ -41,6 +41,12 @@ Public Class DALPedidoMovilDrararen
                 comm.Parameters.AddWithValue("@cliente", BEObj.cliente)
                 comm.Parameters.AddWithValue("@direccion", BEObj.direccion)
                 comm.Parameters.AddWithValue("@IdUsuario", BEObj.IdUsuario)
+                comm.Parameters.AddWithValue("@fechaPedido", BEObj.fechaPedido)
+                comm.Parameters.AddWithValue("@fechaPago", BEObj.fechaPago)
+                comm.Parameters.AddWithValue("@total", BEObj.total)
+                comm.Parameters.AddWithValue("@Latitud", BEObj.Latitud)
+                comm.Parameters.AddWithValue("@Longitud", BEObj.Longitud)
+                comm.Parameters.AddWithValue("@Id", BEObj.IdPedido)
                 data.SelectCommand = comm
                 BEObj.StatusType = Enumerator.StatusType.getItem
                 Dim dr As MySqlDataReader = comm.ExecuteReader
@@ -50,6 +56,7 @@ Public Class DALPedidoMovilDrararen
             End If
 
         Catch ex As Exception
+            Throw
         Finally
             objConnection.dispose()
         End Try
@@ -62,9 +69,9 @@ Public Class DALPedidoMovilDrararen
     ''' </summary>
     Public Function SearchById(ByVal id As String) As OrderMobile
 
+        Dim objConnection As New Conection
         Try
 
-            Dim objConnection As New Conection
             Dim data As New MySqlDataAdapter
             Dim str As String
 
@@ -108,6 +115,8 @@ Public Class DALPedidoMovilDrararen
         Catch ex As Exception
 
             Return Nothing
+        Finally
+            objConnection.dispose()
         End Try
 
     End Function

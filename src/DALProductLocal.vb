@@ -14,8 +14,8 @@ Public Class DALProductLocal
     ''' not found, and Nothing is returned. Any error also returns Nothing.
     ''' </summary>
     Public Function SearchById(id As String) As ProductLocal
+        Dim oConectar As New Conection
         Try
-            Dim oConectar As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
             Dim oProduct As New ProductLocal
@@ -55,6 +55,8 @@ Public Class DALProductLocal
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConectar.dispose()
         End Try
 
     End Function

@@ -13,9 +13,9 @@ Public Class DALProformas
             ' IdFecha takes the server clock.
             SQLString = "INSERT INTO tblproformas (IdProforma,IdEmpresa,IdCliente,IdVendedor,IdSucursal,NroDoc,Fecha,Valido,Descripcion,Descargo,Tc,Monto,Estado,IdFecha,IdAlmacen,Anticipo,Saldo,IdUsuario)VALUES(null,@IdEmpresa, @IdCliente,@IdVendedor,@IdSucursal,@NroDoc, @Fecha, @Valido, @Descripcion, @Descargo,@Tc, @Monto, 1,now() ,@IdAlmacen,@Anticipo,@Saldo,@IdUsuario)"
         ElseIf (BEObj.StatusType = Enumerator.StatusType.Edit) Then
-            SQLString = "UPDATE Sale.PsOrder SET OriginOrderId=@OriginOrderId,TypeIdc = @TypeIdc , CustomerLocalId = @CustomerLocalId ,TemplateCustomerId=@TemplateCustomerId, CreateTypeIdc = @CreateTypeIdc , StateIdc = @StateIdc , CreateUserId = @CreateUserId , UserId = @UserId , Code = @Code , CreateDate = @CreateDate , DeliveryDate = @DeliveryDate , Observation = @Observation,ProcessedDate = @ProcessedDate,DateDelivered=@DateDelivered,ProcessDateUserId=@ProcessDateUserId,DateDeliveredUserId=@DateDeliveredUserId,UpdateDate=@UpdateDate  WHERE Id = @Id"
+            SQLString = "UPDATE tblproformas SET IdEmpresa = @IdEmpresa, IdCliente = @IdCliente, IdVendedor = @IdVendedor, IdSucursal = @IdSucursal, NroDoc = @NroDoc, Fecha = @Fecha, Valido = @Valido, Descripcion = @Descripcion, Descargo = @Descargo, Tc = @Tc, Monto = @Monto, IdAlmacen = @IdAlmacen, Anticipo = @Anticipo, Saldo = @Saldo, IdUsuario = @IdUsuario WHERE IdProforma = @IdProforma"
         ElseIf (BEObj.StatusType = Enumerator.StatusType.Remove) Then
-            SQLString = "DELETE FROM Sale.PsOrder WHERE Id = @Id"
+            SQLString = "DELETE FROM tblproformas WHERE IdProforma = @IdProforma"
         End If
 
         Dim cn As Conection = New Conection()
@@ -24,8 +24,8 @@ Public Class DALProformas
             Dim cmd As MySqlCommand = New MySqlCommand()
 
 
-            ' With StatusType.None nothing is executed, and the parameter values below are those
-            ' used by the INSERT.
+            ' With StatusType.None nothing is executed. Edit and Remove find the quote by
+            ' IdProforma.
             If (BEObj.StatusType <> Enumerator.StatusType.None) Then
                 cmd.Connection = cn.conexion
                 cmd.CommandText = SQLString
@@ -48,6 +48,7 @@ Public Class DALProformas
                 cmd.Parameters.AddWithValue("@Anticipo", Replace(BEObj.Anticipo, ",", "."))
                 cmd.Parameters.AddWithValue("@Saldo", Replace(BEObj.Saldo, ",", "."))
                 cmd.Parameters.AddWithValue("@IdUsuario", BEObj.IdUsuario)
+                cmd.Parameters.AddWithValue("@IdProforma", BEObj.IdProforma)
                 _da.SelectCommand = cmd
                 Dim dtrd As MySqlDataReader = cmd.ExecuteReader()
                 dtrd.Dispose()
@@ -66,8 +67,8 @@ Public Class DALProformas
     ''' on any error.
     ''' </summary>
     Public Function SearchById(ByVal id As String) As OrderMobile
+        Dim conection As Conection = New Conection
         Try
-            Dim conection As Conection = New Conection
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
 
             Dim SQLString As String
@@ -114,6 +115,8 @@ Public Class DALProformas
             Return BEObj
         Catch ex As Exception
             Return Nothing
+        Finally
+            conection.dispose()
         End Try
     End Function
 

@@ -11,8 +11,8 @@ Public Class DALStock
     ''' </summary>
     Public Function ListByAlmacen(ByVal IdVendedor As String, ByVal IdAlmacen As String) As List(Of Stock)
 
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim dr As MySqlDataReader
 
@@ -46,6 +46,8 @@ Public Class DALStock
             Return res
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 

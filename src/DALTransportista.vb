@@ -9,8 +9,8 @@ Public Class DALTransportista
     ''' callers cannot tell the two cases apart.
     ''' </summary>
     Public Function SearchById(id As String) As Transportista
+        Dim oConection As New Conection
         Try
-            Dim oConection As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
             Dim BEObj As New Transportista
@@ -55,6 +55,8 @@ Public Class DALTransportista
             Return BEObj
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConection.dispose()
         End Try
 
     End Function

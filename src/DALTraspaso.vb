@@ -5,8 +5,8 @@ Public Class DALTraspaso
 
 
     ''' <summary>
-    ''' Only the Update status runs a statement here. Any exception is caught and not rethrown, and
-    ''' the connection is disposed in Finally either way.
+    ''' Only the Update status runs a statement here. Any exception is rethrown, and the connection
+    ''' is disposed in Finally either way.
     ''' </summary>
     Public Sub Save(ByRef BEObj As Traspaso)
         Dim sql As String = ""
@@ -39,13 +39,14 @@ Public Class DALTraspaso
                 dr.Close()
             End If
         Catch ex As Exception
+            Throw
         Finally
             oConection.dispose()
         End Try
 
     End Sub
     ''' <summary>
-    ''' Unlike Save, exceptions from this call are rethrown to the caller after the connection is
+    ''' As in Save, exceptions from this call are rethrown to the caller after the connection is
     ''' closed in Finally.
     ''' </summary>
     Public Sub InsertTraspasoEditorial(ByRef BEObj As Traspaso, ByRef BEObjUser As Company)

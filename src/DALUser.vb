@@ -14,8 +14,8 @@ Public Class DALUser
     ''' default values.
     ''' </summary>
     Public Function SearchById(ByVal id As String) As User
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
             Dim da As New MySqlDataAdapter
             Dim sql As String
             Dim Be As New Entities.User
@@ -52,6 +52,8 @@ Public Class DALUser
             Return Be
         Catch ex As Exception
             Return Nothing
+        Finally
+            conexion.dispose()
         End Try
 
     End Function
@@ -109,8 +111,8 @@ Public Class DALUser
     ''' in the same form the column holds. The returned entity includes clave.
     ''' </summary>
     Public Function SearchByIdandPass(ByVal id As String, ByVal pass As String) As User
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
             Dim da As New MySqlDataAdapter
             Dim sql As String
             Dim Be As New Entities.User
@@ -149,6 +151,8 @@ Public Class DALUser
             Return Be
         Catch ex As Exception
             Return Nothing
+        Finally
+            conexion.dispose()
         End Try
 
     End Function

@@ -14,8 +14,8 @@ Public Class DALUserImei
     ''' and the result is Nothing when there is no match or on error.
     ''' </summary>
     Public Function SearchById(ByVal imei As String) As UserImei
+        Dim conexion As New Conection
         Try
-            Dim conexion As New Conection
             Dim da As New MySqlDataAdapter
             Dim sql As String
             Dim Be As New Entities.UserImei
@@ -53,6 +53,8 @@ Public Class DALUserImei
             Return Be
         Catch ex As Exception
             Return Nothing
+        Finally
+            conexion.dispose()
         End Try
 
     End Function

@@ -49,7 +49,7 @@ Public Class DALUserPath
 
 
         Catch ex As Exception
-
+            Throw
         Finally
             ' Releases the connection whether or not the command ran.
             cn.dispose()

@@ -11,8 +11,8 @@ Public Class DALVendedor
     ''' Nothing. With several warehouse rows, only the first is read.
     ''' </summary>
     Function SearchByIdVendedor(IdVendedor As String) As Vendedor
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim BEVentas As New Vendedor
@@ -53,6 +53,8 @@ Public Class DALVendedor
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 
@@ -62,8 +64,8 @@ Public Class DALVendedor
     ''' so MySQL resolves it to whichever joined table has it and rejects it if both do.
     ''' </summary>
     Function SearchById(imei As String) As Vendedor
+        Dim cn As New Conection
         Try
-            Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
             Dim BEVentas As New Vendedor
@@ -101,6 +103,8 @@ Public Class DALVendedor
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            cn.dispose()
         End Try
     End Function
 

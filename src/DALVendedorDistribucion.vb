@@ -10,8 +10,8 @@ Public Class DALVendedorDistribucion
     ''' requirement.
     ''' </summary>
     Public Function SearchById(id As String) As VendedorDistribucion
+        Dim oConection As New Conection
         Try
-            Dim oConection As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
             Dim oBE As New VendedorDistribucion
@@ -58,6 +58,8 @@ Public Class DALVendedorDistribucion
             Return oBE
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConection.dispose()
         End Try
 
     End Function
@@ -67,8 +69,8 @@ Public Class DALVendedorDistribucion
     ''' exception.
     ''' </summary>
     Public Function SearchByIdVendedor(id As String) As VendedorDistribucion
+        Dim oConection As New Conection
         Try
-            Dim oConection As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
             Dim oBE As New VendedorDistribucion
@@ -115,6 +117,8 @@ Public Class DALVendedorDistribucion
             Return oBE
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConection.dispose()
         End Try
 
     End Function

@@ -6,8 +6,8 @@ Public Class DALWebModule
     ''' table's column order matters.
     ''' </summary>
     Function searchAllofDefault() As List(Of WebModulos)
+        Dim Conn = New Conection()
         Try
-            Dim Conn = New Conection()
             Dim adaptador As New MySqlDataAdapter
 #Region "QUERY"
             Dim llista As New List(Of WebModulos)
@@ -38,6 +38,8 @@ Public Class DALWebModule
         Catch ex As Exception
             Return Nothing
 
+        Finally
+            Conn.dispose()
         End Try
 
     End Function

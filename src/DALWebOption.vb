@@ -39,7 +39,8 @@ Public Class DALWebOption
             Return llista
         Catch ex As Exception
             Return Nothing
-
+        Finally
+            Conn.dispose()
         End Try
 
     End Function

@@ -15,8 +15,8 @@ Public Class DALProduct
     ''' itself, not from any warehouse.
     ''' </summary>
     Public Function SearchById(id As String) As Product
+        Dim oConectar As New Conection
         Try
-            Dim oConectar As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
             Dim oProduct As New Product
@@ -51,6 +51,8 @@ Public Class DALProduct
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            oConectar.dispose()
         End Try
 
     End Function

@@ -11,6 +11,8 @@ Public Class CollectionTests
         Call New DALMCobrosPendientes().Save(s)
         Assert.Equal(CInt(Enumerator.StatusType.getItem), s.StatusType)
         Assert.Equal("2026-05-01 08:00:00 100.5 1", Db.Scalar("SELECT concat_ws(' ', apertura, saldoInicial, estado) FROM tblcobrospendientes WHERE idCobrador = 'K1'"))
+        s.StatusType = Enumerator.StatusType.NewItem
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALMCobrosPendientes().Save(s)))
     End Sub
 
     <Fact>
@@ -31,6 +33,7 @@ Public Class CollectionTests
         Assert.Equal(CStr(id), open.idRegistro)
         Assert.Equal(100.5, open.saldoInicial)
         Assert.Null(New DALMCobrosPendientes().SearchByCobrador("K3X"))
+        Db.AssertReleasesConnections(Sub() Call New DALMCobrosPendientes().SearchByCobrador("K3X"))
     End Sub
 
     <Fact>
@@ -49,6 +52,8 @@ Public Class CollectionTests
         Call New DALCobrosPendientes().Save(c)
         Assert.Equal(CInt(Enumerator.StatusType.getItem), c.StatusType)
         Assert.Equal("CL5 2026-05-02 10:00:00 7 12.5 cuota 1", Db.Scalar("SELECT concat_ws(' ', IdCliente, fecha, nroDoc, monto, detalle, estado) FROM tbldetcobrospendientes WHERE idRegistro = 50"))
+        c.StatusType = Enumerator.StatusType.NewItem
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALCobrosPendientes().Save(c)))
     End Sub
 
     <Fact>
@@ -121,5 +126,6 @@ Public Class CollectionTests
         Assert.Equal(25.5, p.Monto)
         Assert.Equal("CL11", p.IdCodigo)
         Assert.Empty(dal.ListByIdPedido(1102))
+        Db.WithServerDown(Sub() Assert.Null(dal.ListByIdPedido(1100)))
     End Sub
 End Class

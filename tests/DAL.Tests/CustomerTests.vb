@@ -18,6 +18,8 @@ Public Class CustomerTests
         Assert.Equal(CInt(Enumerator.StatusType.Obtain), c.StatusType)
         Assert.Equal("1", Db.Scalar("SELECT estado FROM tblclientes WHERE IdCliente = 'C1' AND IdFecha IS NOT NULL AND IdNegocio = 3"))
         Assert.Equal(Db.Scalar("SELECT dayofweek(now())"), Db.Scalar("SELECT IdRegistro FROM tblclientediames WHERE IdCliente = 'C1'"))
+        c.StatusType = Enumerator.StatusType.Insert
+        Assert.Throws(Of MySqlException)(Sub() Call New DALCLientes().Save(c))
     End Sub
 
     <Fact>
@@ -49,13 +51,7 @@ Public Class CustomerTests
 
     <Fact>
     Sub C3_SearchByNitGivesNothingWhenServerRefuses()
-        Dim setting = Environment.GetEnvironmentVariable("DAL_CONNECTION_STRING")
-        Environment.SetEnvironmentVariable("DAL_CONNECTION_STRING", "Server=127.0.0.1;Port=1;Uid=dal;Pwd=dal;SslMode=None;Connection Timeout=2")
-        Try
-            Assert.Null(New DALCLientes().searchByNit("C3"))
-        Finally
-            Environment.SetEnvironmentVariable("DAL_CONNECTION_STRING", setting)
-        End Try
+        Db.WithServerDown(Sub() Assert.Null(New DALCLientes().searchByNit("C3")))
     End Sub
 
     <Fact>
@@ -103,7 +99,9 @@ Public Class CustomerTests
         c.StatusType = ClientesDistribucion.Enumerator.StatusType.Add
         Call New DALCLientesDistribucion().Save(c)
         Assert.Equal(CInt(ClientesDistribucion.Enumerator.StatusType.Nothing), c.StatusType)
-        Assert.Equal("3 Tienda C8", Db.Scalar("SELECT concat(tipo, ' ', Contacto) FROM tblclientes WHERE IdCliente = 'C8'"))
+        Assert.Equal("3 Luis", Db.Scalar("SELECT concat(tipo, ' ', Contacto) FROM tblclientes WHERE IdCliente = 'C8'"))
+        c.StatusType = ClientesDistribucion.Enumerator.StatusType.Add
+        Assert.Throws(Of MySqlException)(Sub() Call New DALCLientesDistribucion().Save(c))
     End Sub
 
     <Fact>
@@ -121,6 +119,8 @@ Public Class CustomerTests
         Call New DALCLientesDistribucion().SaveWithOutPriceList(c)
         Assert.Equal(CInt(Clientes.Enumerator.StatusType.Nothing), c.StatusType)
         Assert.Equal("Bazar", Db.Scalar("SELECT Nombre FROM tblclientes WHERE IdCliente = 'C10'"))
+        c.StatusType = Clientes.Enumerator.StatusType.Add
+        Assert.Throws(Of MySqlException)(Sub() Call New DALCLientesDistribucion().SaveWithOutPriceList(c))
     End Sub
 
     <Fact>
@@ -129,6 +129,7 @@ Public Class CustomerTests
         Dim dal As New DALCLientesDistribucion
         Assert.Equal("Cliente C11", dal.searchByNit("C11").nombre)
         Assert.Null(dal.searchByNit("C11-missing"))
+        Db.AssertReleasesConnections(Sub() dal.searchByNit("C11-missing"))
     End Sub
 
     <Fact>
@@ -174,12 +175,14 @@ Public Class CustomerTests
         Dim c = New DALCliente().SearchById("C16")
         Assert.Equal("c@x.bo", c.email)
         Assert.Equal(1, c.estado)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALCliente().SearchById("C16-missing")))
     End Sub
 
     <Fact>
     Sub C17_ClienteVentaByNit()
         Db.Exec("INSERT INTO tblclientesfactura VALUES ('4455', 'Perez')")
         Assert.Equal("Perez", New DALCLienteVenta().searchByNit("4455").nombre)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALCLienteVenta().searchByNit("4455-missing")))
     End Sub
 
     <Fact>

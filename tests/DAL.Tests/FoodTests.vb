@@ -17,6 +17,8 @@ Public Class FoodTests
         p.StatusType = Enumerator.StatusType.Update
         dal.Save(p)
         Assert.Equal(30, dal.SearchById(CInt(id)).Estado)
+        p.StatusType = Enumerator.StatusType.Add
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() dal.Save(p)))
     End Sub
 
     <Fact>
@@ -36,6 +38,7 @@ Public Class FoodTests
     Sub F5_LineThroughCall()
         Call New DALPedidoFood().calldetpedidofood(50, 502, 3D, 4D, Nothing)
         Assert.Equal("502 12.00 CENTRAL  1", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, IdSucursal, Descripcion, Estado) FROM tbldetpedidofood WHERE IdPedido = 50"))
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALPedidoFood().calldetpedidofood(50, 502, 3D, 4D, Nothing)))
     End Sub
 
     <Fact>
@@ -49,6 +52,9 @@ Public Class FoodTests
         Assert.Equal(35.5D, found.Monto)
         Assert.Null(dal.SearchById(-1))
         Assert.Equal({CStr(open), CStr(served)}, dal.ListPedidoFood(open & "," & served).Select(Function(f) f.IdPedido).OrderBy(Function(s) CInt(s)))
+        Dim sinNit = Db.Scalar("INSERT INTO tblpedidofood (Nit, Estado) VALUES ('S/N', 1); SELECT LAST_INSERT_ID()")
+        Assert.Equal("S/N", dal.SearchById(CInt(sinNit)).Nit)
+        Assert.Equal("S/N", Assert.Single(dal.ListPedidoFood(sinNit)).Nit)
     End Sub
 
     <Fact>
@@ -74,6 +80,13 @@ Public Class FoodTests
         Dim found = dal.SearchById(110)
         Assert.Equal("CENTRAL", found.IdSucursal)
         Assert.Equal(6D, found.SubTotal)
+        Db.AssertReleasesConnections(Sub() Assert.Null(dal.SearchById(-1)))
+        line.StatusType = Enumerator.StatusType.Add
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() dal.Save(line)))
+        Dim pedido = AddPedidoFood("V-F11", 1)
+        Dim servida As New detPedidoFood With {.IdPedido = pedido, .IdProducto = "P11", .Estado = 30, .StatusType = Enumerator.StatusType.Update}
+        dal.Save(servida)
+        Assert.Equal("30", Db.Scalar("SELECT Estado FROM tblpedidofood WHERE IdPedido = @0", pedido))
         Db.Exec("UPDATE tbldetpedidofood SET Comanda = 4 WHERE IdPedido = 110")
         Db.Exec("INSERT INTO tbldetpedidofood (IdPedido, IdProducto, Estado) VALUES (110, 'P11B', 2)")
         Assert.Equal(4, Assert.Single(dal.ListDetPedidoFood(110)).Comanda)

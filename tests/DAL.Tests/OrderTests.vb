@@ -24,6 +24,16 @@ Public Class OrderTests
         Assert.Equal(-63.25F, found.Longitud)
         Assert.Equal(New Date(2026, 7, 1, 9, 30, 0), found.fechaPedido)
         Assert.Equal(1, found.Estado)
+        found.cliente = "Eva Rios"
+        found.StatusType = Enumerator.StatusType.Edit
+        dal.Save(found)
+        Assert.Equal("Eva Rios", dal.SearchById(found.IdPedido).cliente)
+        found.StatusType = Enumerator.StatusType.Delete
+        dal.Save(found)
+        Assert.Null(dal.SearchById(found.IdPedido))
+        Db.AssertReleasesConnections(Sub() dal.SearchById(found.IdPedido))
+        o.StatusType = Enumerator.StatusType.Create
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() dal.Save(o)))
     End Sub
 
     <Fact>
@@ -37,30 +47,59 @@ Public Class OrderTests
         Assert.Equal("Calle 9", found.direccion)
         Assert.Equal(-17.5F, found.Latitud)
         Assert.Equal("U1", found.IdUsuario)
+        found.direccion = "Calle 10"
+        found.StatusType = Enumerator.StatusType.UpdateItem
+        dal.Save(found)
+        Assert.Equal("Calle 10", dal.SearchById(found.IdPedido).direccion)
+        found.StatusType = Enumerator.StatusType.DeleteItem
+        dal.Save(found)
+        Assert.Null(dal.SearchById(found.IdPedido))
+        Db.AssertReleasesConnections(Sub() dal.SearchById(found.IdPedido))
+        o.StatusType = Enumerator.StatusType.NewItem
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() dal.Save(o)))
+        Dim culture = Globalization.CultureInfo.CurrentCulture
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("es-BO")
+        Try
+            dal.Save(o)
+        Finally
+            Globalization.CultureInfo.CurrentCulture = culture
+        End Try
+        Assert.Equal(-63.25F, dal.SearchById(dal.FindMaxId().ToString()).Longitud)
     End Sub
 
     <Fact>
     Sub M7_M8_OrderLineSaveAndSearch()
-        Dim line As New DetOrderMobile With {.IdPedido = 70, .IdProducto = "P7", .Cantidad = 2.5D, .Precio = 4, .SubTotal = 10D, .StatusType = Enumerator.StatusType.NewRegister}
+        Dim line As New DetOrderMobile With {.IdPedido = 70, .IdProducto = "P7", .Cantidad = 2.5D, .Precio = 4.5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.NewRegister}
         Dim dal As New DALDetailOrderMobile
         dal.Save(line)
         Assert.Equal(CInt(Enumerator.StatusType.NoChanged), line.StatusType)
-        Dim found = dal.SearchById(Db.Scalar("SELECT Id FROM tbldetpedidosmobil WHERE IdPedido = 70"))
+        Dim id = Db.Scalar("SELECT Id FROM tbldetpedidosmobil WHERE IdPedido = 70")
+        Dim found = dal.SearchById(id)
         Assert.Equal("P7", found.IdProducto)
         Assert.Equal(2.5D, found.Cantidad)
-        Assert.Equal(4, found.Precio)
+        Assert.Equal(4.5D, found.Precio)
         Assert.Equal(10D, found.SubTotal)
+        found.Cantidad = 3D
+        found.StatusType = Enumerator.StatusType.Modify
+        dal.Save(found)
+        Assert.Equal(3D, dal.SearchById(id).Cantidad)
+        found.StatusType = Enumerator.StatusType.Delete
+        dal.Save(found)
+        Assert.Null(dal.SearchById(id))
+        Db.AssertReleasesConnections(Sub() dal.SearchById(id))
+        line.StatusType = Enumerator.StatusType.NewRegister
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() dal.Save(line)))
     End Sub
 
     <Fact>
     Sub M9_PedidoMovilCreate()
         Dim dal As New DALPedidoMovil
-        Dim p As New PedidoMovil With {.IdAlmacen = "A9", .IdCliente = "CL9", .IdVendedor = "V-M9", .IdSucursal = "S1", .Nit = "99", .nombre = "O'Brien", .fecha = New Date(2026, 7, 3, 8, 0, 0),
+        Dim p As New PedidoMovil With {.IdAlmacen = "A9", .IdCliente = "CL'9", .IdVendedor = "V-M9", .IdSucursal = "S1", .Nit = "99", .nombre = "O'Brien", .fecha = New Date(2026, 7, 3, 8, 0, 0),
             .NroDoc = 5, .Monto = 80.5, .latitud = "-17.1", .longitud = "-63.1", .estado = 1, .IdFactura = 0, .IdDosificacion = 0, .tipo = 1, .Anticipo = 10, .Descuento = 1.5D,
             .Saldo = 69, .IdMotivo = 0, .Descripcion = "pedido", .FecEnt = New Date(2026, 7, 4, 9, 0, 0), .IdTipoVenta = "CONTADO", .Costo = 50, .Volumen = 1, .Peso = 2, .Bulto = 3,
             .StatusType = Enumerator.StatusType.Create}
         dal.Save(p, New ParametroMobil With {.IdUsuario = "U9"})
-        Assert.Equal("O'Brien 80.5 69 2026-07-04 09:00:00 CONTADO U9 0", Db.Scalar("SELECT concat_ws(' ', Nombre, Monto, Saldo, FecEnt, IdTipoVenta, IdUsuario, IdMotivo) FROM tblpedidosmobil WHERE IdVendedor = 'V-M9'"))
+        Assert.Equal("O'Brien 80.5 69 2026-07-04 09:00:00 CONTADO U9 CL'9", Db.Scalar("SELECT concat_ws(' ', Nombre, Monto, Saldo, FecEnt, IdTipoVenta, IdUsuario, IdMotivo, IdCliente) FROM tblpedidosmobil WHERE IdVendedor = 'V-M9'"))
     End Sub
 
     <Fact>
@@ -131,6 +170,7 @@ Public Class OrderTests
         Dim shipped = Assert.Single(New DALPedidoMovil().ListPedidoMobilByTransportista("E16", "2026-07-01", "2026-07-31"))
         Assert.Equal(CStr(a), shipped.IdPedido)
         Assert.Equal(2.5D, shipped.Peso)
+        Assert.Equal(CStr(a), Assert.Single(New DALPedidoMovil().ListPedidoMobilByTransportista("E16B, E16", "2026-07-01", "2026-07-31")).IdPedido)
     End Sub
 
     <Fact>
@@ -176,6 +216,7 @@ Public Class OrderTests
         Dim dal As New DALPedidoMovil
         Assert.Equal("CL21", dal.getByIdPedido(last).IdCliente)
         Assert.Equal(CStr(last), dal.ListUltPedidosByCliente("CL21", "3").IdPedido)
+        Assert.Equal(CStr(last), dal.ListUltPedidosByCliente("CL21B,CL21", "3").IdPedido)
     End Sub
 
     <Fact>
@@ -200,6 +241,9 @@ Public Class OrderTests
         Assert.Equal(2, found.Estado)
         Assert.Equal(New Date(2026, 7, 8, 12, 0, 0), found.fecha)
         Assert.Empty(dal.ListEnvioFood("V-M24"))
+        Db.AssertReleasesConnections(Sub() Assert.Null(dal.SearchById("0")))
+        e.StatusType = Enumerator.StatusType.NewRegister
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() dal.Save(e)))
     End Sub
 
     <Fact>
@@ -210,16 +254,33 @@ Public Class OrderTests
         dal.Save(q)
         Dim id = dal.FindMaxId()
         Assert.Equal("CL28 120.50 6.9600 1", Db.Scalar("SELECT concat_ws(' ', IdCliente, Monto, Tc, Estado) FROM tblproformas WHERE IdProforma = @0", id))
+        q.IdProforma = id
+        q.Monto = 99D
+        q.StatusType = Enumerator.StatusType.Edit
+        dal.Save(q)
+        Assert.Equal("99.00", Db.Scalar("SELECT Monto FROM tblproformas WHERE IdProforma = @0", id))
+        q.StatusType = Enumerator.StatusType.Remove
+        dal.Save(q)
+        Assert.Equal("0", Db.Scalar("SELECT count(*) FROM tblproformas WHERE IdProforma = @0", id))
         Dim pedido = AddPedido("V-M29", "CL29", 1, "2026-07-09", 0)
         Assert.Equal("Ana", dal.SearchById(CStr(pedido)).cliente)
         Assert.Null(dal.SearchById("0"))
+        Db.AssertReleasesConnections(Sub() dal.SearchById("0"))
     End Sub
 
     <Fact>
     Sub M31_ProformaLine()
         Dim line As New DetProformas With {.IdProforma = 31, .IdProducto = "P31", .Enviado = 2D, .Precio = 5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.New}
-        Call New DALDetProformas().Save(line)
+        Dim dal As New DALDetProformas
+        dal.Save(line)
         Assert.Equal("P31 2.00 10.00", Db.Scalar("SELECT concat_ws(' ', IdProducto, Enviado, SubTotal) FROM tbldetproformas WHERE IdProforma = 31"))
+        line.Recibido = 2D
+        line.StatusType = Enumerator.StatusType.Update
+        dal.Save(line)
+        Assert.Equal("2.00", Db.Scalar("SELECT Recibido FROM tbldetproformas WHERE IdProforma = 31"))
+        line.StatusType = Enumerator.StatusType.Delete
+        dal.Save(line)
+        Assert.Equal("0", Db.Scalar("SELECT count(*) FROM tbldetproformas WHERE IdProforma = 31"))
     End Sub
 
     <Fact>

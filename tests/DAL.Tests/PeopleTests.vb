@@ -15,6 +15,7 @@ Public Class PeopleTests
         Dim v = New DALVendedor().SearchByIdVendedor("P1")
         Assert.Equal("A1", v.idAlmacen)
         Assert.Equal("Mercado", v.referencia)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALVendedor().SearchByIdVendedor("P1-missing")))
     End Sub
 
     <Fact>
@@ -23,6 +24,7 @@ Public Class PeopleTests
         Dim v = New DALVendedor().SearchById("IMEI-P2")
         Assert.Equal("P2", v.idVendedor)
         Assert.Equal("A2", v.idAlmacen)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALVendedor().SearchById("IMEI-missing")))
     End Sub
 
     <Fact>
@@ -40,12 +42,14 @@ Public Class PeopleTests
         Dim dal As New DALVendedorDistribucion
         Assert.Equal("Vendedor P4", dal.SearchById("P4").nombre)
         Assert.Null(dal.SearchById("P4B"))
+        Db.AssertReleasesConnections(Sub() dal.SearchById("P4B"))
     End Sub
 
     <Fact>
     Sub P5_VendedorDistribucionById()
         AddVendedor("P5", "S5", "A5")
         Assert.Equal("S5", New DALVendedorDistribucion().SearchByIdVendedor("P5").idSucursal)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALVendedorDistribucion().SearchByIdVendedor("P5-missing")))
     End Sub
 
     <Fact>
@@ -81,6 +85,7 @@ Public Class PeopleTests
         Assert.Equal("P9", c.idCobrador)
         Assert.Equal(2026, c.idGestion)
         Assert.Null(dal.SearchById("IMEI-missing"))
+        Db.AssertReleasesConnections(Sub() dal.SearchById("IMEI-missing"))
     End Sub
 
     <Fact>
@@ -89,12 +94,14 @@ Public Class PeopleTests
         Dim c = New DALCobrador().SearchByIdCobrador("P10")
         Assert.Equal("IMEI-P10", c.imei)
         Assert.Equal("Cobrador P10", c.nombre)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALCobrador().SearchByIdCobrador("P10-missing")))
     End Sub
 
     <Fact>
     Sub P11_UserById()
         Db.Exec("INSERT INTO tblusuarios VALUES ('P11', 'S1', 'Ana', 'secreto', 'ADMIN', 1)")
         Assert.Equal("ADMIN", New DALUser().SearchById("P11").nivel)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALUser().SearchById("P11-missing")))
     End Sub
 
     <Fact>
@@ -109,6 +116,7 @@ Public Class PeopleTests
         Dim dal As New DALUser
         Assert.Equal("Ivo", dal.SearchByIdandPass("P13", "secreto").nombre)
         Assert.Null(dal.SearchByIdandPass("P13", "otra"))
+        Db.AssertReleasesConnections(Sub() dal.SearchByIdandPass("P13", "otra"))
     End Sub
 
     <Fact>
@@ -118,6 +126,7 @@ Public Class PeopleTests
         Assert.Equal("U14", u.IdUsuario)
         Assert.Equal("1", u.estado)
         Assert.Equal(New Date(2026, 1, 2, 8, 0, 0), u.inicio)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALUserImei().SearchById("IMEI-missing")))
     End Sub
 
     <Fact>
@@ -126,6 +135,8 @@ Public Class PeopleTests
         Call New DALUserPath().Save(p)
         Assert.Equal(CInt(Enumerator.StatusType.None), p.StatusType)
         Assert.Equal("-17.15 -63.1 2026-03-04 11:05:00", Db.Scalar("SELECT concat_ws(' ', latitud, longitud, fecha) FROM tbluserpath WHERE idUsuarioImei = 15"))
+        p.StatusType = Enumerator.StatusType.Insert
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALUserPath().Save(p)))
     End Sub
 
     <Fact>
@@ -148,6 +159,7 @@ Public Class PeopleTests
     Sub P18_TransportistaById()
         Db.Exec("INSERT INTO tbltransportistas VALUES ('P18', 'Trans SRL', 'Calle 7', '74', 'Terminal', 1)")
         Assert.Equal("Terminal", New DALTransportista().SearchById("P18").Referencia)
+        Db.AssertReleasesConnections(Sub() Assert.Null(New DALTransportista().SearchById("P18-missing")))
     End Sub
 
     <Fact>

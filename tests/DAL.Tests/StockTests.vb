@@ -14,6 +14,7 @@ Public Class StockTests
         Dim p = dal.SearchById("S1")
         Assert.Equal("Libro S1", p.descripcion)
         Assert.Equal(35D, p.precioVenta)
+        Db.AssertReleasesConnections(Sub() Assert.Null(dal.SearchById("S1-missing")))
         Dim almacen = Assert.Single(dal.lstProducts("AS1"))
         Assert.Equal(12D, almacen.disponibilidad)
         Assert.Equal(40D, almacen.precioVenta)
@@ -118,6 +119,10 @@ Public Class StockTests
         Assert.Equal("AS15 S15 0.00,AS15 S15B 4.00,AS15B S15 11.00,AS15B S15B 2.00",
                      Db.Scalar("SELECT group_concat(concat_ws(' ', IdAlmacen, IdProducto, disponibilidad) ORDER BY IdAlmacen, IdProducto) FROM tblinventarioeditorial WHERE IdAlmacen LIKE 'AS15%'"))
         Assert.All(New DALDetTraspaso().ListByIdTraspaso(first.IdTraspaso), Sub(d) Assert.Equal(d.Cantidad, d.Recibido))
+        first.StatusType = Entities.Enumerator.StatusType.Update
+        second.StatusType = Traspaso.Enumerator.StatusType.Edit
+        Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALTraspaso().Save(first)),
+                          Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALDetTraspaso().Save(second)))
     End Sub
 
     <Fact>
@@ -148,5 +153,7 @@ Public Class StockTests
         dal.UpdateDosificacion(d)
         Assert.Equal(11L, dal.searchAllofDefault("IMEI-S18").NroActual)
         Assert.Null(dal.searchAllofDefault("IMEI-missing").Llave)
+        Db.WithServerDown(Sub() Assert.Null(dal.searchAllofDefault("IMEI-S18")),
+                          Sub() Assert.Throws(Of MySqlException)(Sub() dal.UpdateDosificacion(d)))
     End Sub
 End Class
