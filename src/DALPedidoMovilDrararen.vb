@@ -127,9 +127,9 @@ Public Class DALPedidoMovilDrararen
     ''' </summary>
     Function FindMaxId() As Long
 
+        Dim objConnection As New Conection
         Try
 
-            Dim objConnection As New Conection
             Dim data As New MySqlDataAdapter
             Dim str As String
 
@@ -160,6 +160,8 @@ Public Class DALPedidoMovilDrararen
         Catch ex As Exception
 
             Return 0
+        Finally
+            objConnection.dispose()
         End Try
 
     End Function
