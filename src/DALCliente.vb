@@ -18,7 +18,7 @@ Public Class DALCliente
             Dim cmd As New MySqlCommand
             cmd.Connection = cn.conexion
             cmd.CommandText = _query
-            cmd.Parameters.AddWithValue("@idCliente", CStr(idCliente))
+            cmd.Parameters.AddWithValue("@idCliente", idCliente)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
             Dim registronumeros As Long = 0

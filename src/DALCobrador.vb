@@ -37,7 +37,7 @@ Public Class DALCobrador
             While (dr.Read() = True)
                 Dim Item As New CobradorWeb
 
-                Item.IdVendedor = CStr(dr.GetString(0))
+                Item.IdVendedor = dr.GetString(0)
                 If (Not dr.IsDBNull(1)) Then Item.nombre = dr.GetString(1)
                 If (Not dr.IsDBNull(2)) Then Item.direccion = dr.GetString(2)
                 If (Not dr.IsDBNull(3)) Then Item.telefono = dr.GetString(3)
@@ -85,7 +85,7 @@ Public Class DALCobrador
             While (dr.Read() = True)
                 Dim Item As New CobradorWeb
 
-                Item.IdVendedor = CStr(dr.GetString(0))
+                Item.IdVendedor = dr.GetString(0)
                 If (Not dr.IsDBNull(1)) Then Item.nombre = dr.GetString(1)
                 If (Not dr.IsDBNull(2)) Then Item.direccion = dr.GetString(2)
                 If (Not dr.IsDBNull(3)) Then Item.telefono = dr.GetString(3)

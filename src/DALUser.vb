@@ -42,7 +42,7 @@ Public Class DALUser
                     Be.nivel = dr.GetString(4)
                 End If
                 If Not dr.IsDBNull(5) Then
-                    Be.estado = CType(dr.GetInt32(5), Integer)
+                    Be.estado = dr.GetInt32(5)
                 End If
             Else
                 Return Nothing
@@ -93,7 +93,7 @@ Public Class DALUser
                     Be.nivel = dr.GetString(4)
                 End If
                 If Not dr.IsDBNull(5) Then
-                    Be.estado = CType(dr.GetInt32(5), Integer)
+                    Be.estado = dr.GetInt32(5)
                 End If
                 list.Add(Be)
             End While
@@ -141,7 +141,7 @@ Public Class DALUser
                     Be.nivel = dr.GetString(4)
                 End If
                 If Not dr.IsDBNull(5) Then
-                    Be.estado = CType(dr.GetInt32(5), Integer)
+                    Be.estado = dr.GetInt32(5)
                 End If
             Else
                 Return Nothing

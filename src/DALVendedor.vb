@@ -136,7 +136,7 @@ Public Class DALVendedor
             While (dr.Read() = True)
                 Dim Item As New Vendedor
 
-                Item.idVendedor = CStr(dr.GetString(0))
+                Item.idVendedor = dr.GetString(0)
                 If (Not dr.IsDBNull(1)) Then Item.nombre = dr.GetString(1)
                 If (Not dr.IsDBNull(2)) Then Item.direccion = dr.GetString(2)
                 If (Not dr.IsDBNull(3)) Then Item.telefono = dr.GetString(3)
