@@ -30,9 +30,8 @@ Public Class DALCLientes
             Dim cmd As New MySqlCommand
 
             If BEObj.StatusType = Enumerator.StatusType.Insert Then
-                Dim dynQuery As String = query
                 cmd.Connection = cn.conexion
-                cmd.CommandText = dynQuery
+                cmd.CommandText = query
                 cmd.Parameters.AddWithValue("@IdCliente", BEObj.IdCliente)
                 cmd.Parameters.AddWithValue("@IdSucursal", BEObj.IdSucursal)
                 cmd.Parameters.AddWithValue("@IdTipoCliente", BEObj.IdTipoCliente)
@@ -96,9 +95,8 @@ Public Class DALCLientes
             Dim cmd As New MySqlCommand
 
             If BEObj.StatusType = Enumerator.StatusType.Insert Then
-                Dim dynQuery As String = query
                 cmd.Connection = cn.conexion
-                cmd.CommandText = dynQuery
+                cmd.CommandText = query
                 cmd.Parameters.AddWithValue("@IdCliente", BEObj.IdCliente)
                 cmd.Parameters.AddWithValue("@IdSucursal", BEObj.IdSucursal)
                 cmd.Parameters.AddWithValue("@IdTipoCliente", BEObj.IdTipoCliente)
@@ -266,10 +264,8 @@ Public Class DALCLientes
             Dim da As New MySqlDataAdapter
             Dim cmd As New MySqlCommand
 
-            Dim dynQuery As String = query
-
             cmd.Connection = cn.conexion
-            cmd.CommandText = dynQuery
+            cmd.CommandText = query
             cmd.Parameters.AddWithValue("@Latitud", BEObj.Latitud)
             cmd.Parameters.AddWithValue("@Longitud", BEObj.Longitud)
             cmd.Parameters.AddWithValue("@IdCliente", BEObj.IdCliente)

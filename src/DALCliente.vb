@@ -21,7 +21,6 @@ Public Class DALCliente
             cmd.Parameters.AddWithValue("@idCliente", idCliente)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
 
             dr = cmd.ExecuteReader()
@@ -45,7 +44,6 @@ Public Class DALCliente
             Return BEVentas
 
         Catch ex As Exception
-            Dim BEVentas As New Cliente
             Return Nothing
         Finally
             cn.dispose()

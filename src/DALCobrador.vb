@@ -29,7 +29,6 @@ Public Class DALCobrador
             cmd.Parameters.AddWithValue("@idSucursal", idSucursal)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
 
             dr = cmd.ExecuteReader()
@@ -77,7 +76,6 @@ Public Class DALCobrador
             cmd.Parameters.AddWithValue("@idSucursal", idSucursal)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
 
             dr = cmd.ExecuteReader()
@@ -125,7 +123,6 @@ Public Class DALCobrador
             cmd.Parameters.AddWithValue("@imei", imei)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
             dr = cmd.ExecuteReader()
 
@@ -174,7 +171,6 @@ Public Class DALCobrador
             cmd.Parameters.AddWithValue("@id", id)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
             dr = cmd.ExecuteReader()
 

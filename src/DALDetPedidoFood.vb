@@ -29,10 +29,9 @@ Public Class DALDetPedidoFood
 
             If BEObj.StatusType = Enumerator.StatusType.Update Then
 
-                Dim query As String = sql
                 With comando
                     .Connection = Conn.conexion
-                    .CommandText = query
+                    .CommandText = sql
                     .Parameters.AddWithValue("@p0", BEObj.Estado)
                     .Parameters.AddWithValue("@p1", BEObj.IdPedido)
                 End With
@@ -47,11 +46,9 @@ Public Class DALDetPedidoFood
             ' This is a plain If rather than ElseIf, but the Update branch has already switched
             ' StatusType to NoAction, so at most one statement runs per call.
             If BEObj.StatusType = Enumerator.StatusType.Add Then
-                Dim query As String = sql
-
                 With comando
                     .Connection = Conn.conexion
-                    .CommandText = query
+                    .CommandText = sql
                     .Parameters.AddWithValue("@IdPedido", BEObj.IdPedido)
                     ' A null product id or description is sent as an empty string. SubTotal is
                     ' stored as given and is not recomputed from Cantidad and Precio.

@@ -63,7 +63,6 @@ Public Class DALEnvioFood
 
             If (BEObj.StatusType = Enumerator.StatusType.NewRegister) Then
 
-                Dim strcmd As String = sql
                 cmd.Parameters.AddWithValue("@IdPedido", BEObj.IdPedido)
                 cmd.Parameters.AddWithValue("@IdSucursal", BEObj.IdSucursal)
                 cmd.Parameters.AddWithValue("@IdCliente", BEObj.IdCliente)
@@ -78,7 +77,7 @@ Public Class DALEnvioFood
                 cmd.Connection = conexion.conexion
 
 
-                cmd.CommandText = strcmd
+                cmd.CommandText = sql
 
                 da.SelectCommand = cmd
                 BEObj.StatusType = Enumerator.StatusType.NoChanged

@@ -60,8 +60,6 @@ Public Class DALInventarioMobil
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
 
 
-            Dim obj As OrderMobile = New OrderMobile
-
             Dim SQLString As String
             SQLString = " SELECT max(IdRegistro) FROM tblinventariomobil "
 

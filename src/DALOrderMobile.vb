@@ -44,10 +44,9 @@ Public Class DALOrderMobile
             Log.Debug("DENTRO METODO DALORderMobile SAVE")
             If Not BEObj.StatusType = Enumerator.StatusType.Read Then
                 'tipoPago, fechapedido,fechapago,total,cliente,direccion,latitud,longitud,estado
-                Dim sql As String = strSQL
-                Log.Debug("SENTENCIA INSERT" + sql)
+                Log.Debug("SENTENCIA INSERT" + strSQL)
                 comando.Connection = oConectar.conexion
-                comando.CommandText = sql
+                comando.CommandText = strSQL
                 comando.Parameters.AddWithValue("@IdTipoPago", BEObj.tipoPago)
                 ' Dates go as text with minutes only, so 14:05:37 is sent as 14:05 and the seconds
                 ' are lost.
@@ -149,7 +148,6 @@ Public Class DALOrderMobile
             Dim oConectar As New Conection
             Dim adapter As New MySqlDataAdapter
             Dim sql As String
-            Dim oOrderMobile As New OrderMobile
             sql = " SELECT max(idPedido) FROM tblpedidosmobil "
             Dim comando As New MySqlCommand
             comando.Connection = oConectar.conexion

@@ -32,10 +32,9 @@ Public Class DALPedidoFood
 
             If BEObj.StatusType = Enumerator.StatusType.Update Then
 
-                Dim query As String = sql
                 With comando
                     .Connection = Conn.conexion
-                    .CommandText = query
+                    .CommandText = sql
                     .Parameters.AddWithValue("@IdPedido", BEObj.IdPedido)
                 End With
                 adaptador.SelectCommand = comando
@@ -49,11 +48,9 @@ Public Class DALPedidoFood
             ' This is a separate If, but Update has already set NoAction, so only one statement
             ' runs per call.
             If BEObj.StatusType = Enumerator.StatusType.Add Then
-                Dim query As String = sql
-
                 With comando
                     .Connection = Conn.conexion
-                    .CommandText = query
+                    .CommandText = sql
                     ' Null strings are sent as empty strings. IdCliente and Monto are passed
                     ' through unchanged.
                     .Parameters.AddWithValue("@Nit", If(BEObj.Nit, ""))
@@ -409,7 +406,6 @@ Public Class DALPedidoFood
         Try
             Dim adaptador As New MySqlDataAdapter
 #Region "QUERY"
-            Dim llista As New OrderMobile
             Dim Sql As String
             Sql = " SELECT max(IdPedido) FROM tblpedidofood "
 #End Region

@@ -679,7 +679,6 @@ Public Class DALPedidoMovil
         Dim row As New PedidoMovil
         Try
             Dim dad As MySqlDataAdapter = New MySqlDataAdapter()
-            Dim rows As New List(Of PedidoMovil)
             Dim SqlStr As String
             Dim oCmd As MySqlCommand = New MySqlCommand()
 
@@ -742,7 +741,6 @@ Public Class DALPedidoMovil
             Dim conx As Conection = New Conection()
             Dim dad As MySqlDataAdapter = New MySqlDataAdapter()
             Dim SqlStr As String
-            Dim rows As New OrderMobile
 
             SqlStr = " SELECT max(idPedido) FROM tblpedidosmobil "
             Dim oCmd As MySqlCommand = New MySqlCommand()

@@ -133,7 +133,6 @@ Public Class DALPedidoMovilDrararen
             Dim data As New MySqlDataAdapter
             Dim str As String
 
-            Dim bePedido As New OrderMobile
 
             str = " SELECT max(idPedido) FROM tblpedidosmobil "
             Dim comm As New MySqlCommand

@@ -129,8 +129,6 @@ Public Class DALProformas
             Dim dataAdapter As MySqlDataAdapter = New MySqlDataAdapter()
 
 
-            Dim obj As OrderMobile = New OrderMobile
-
             Dim SQLString As String
             SQLString = " SELECT max(IdProforma) FROM tblproformas "
 

@@ -24,9 +24,8 @@ Public Class DALTraspaso
             Dim adapter As New MySqlDataAdapter
             Dim command As New MySqlCommand
             If BEObj.StatusType = Entities.Enumerator.StatusType.Update Then
-                Dim q As String = sql
                 command.Connection = oConection.conexion
-                command.CommandText = q
+                command.CommandText = sql
                 command.Parameters.AddWithValue("@IdTraspaso", BEObj.IdTraspaso)
                 ' A null IdUsuario is bound as an empty string.
                 command.Parameters.AddWithValue("@IdUsuario", If(BEObj.IdUsuario, ""))

@@ -63,7 +63,6 @@ Public Class DALUserPath
             Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVendedor As New OrderMobile
 
             _query = " SELECT max(idUserPath) FROM tbluserpath "
 
@@ -90,9 +89,7 @@ Public Class DALUserPath
 
         Catch ex As Exception
 
-            Dim registronumeros As Long = 0
-
-            Return registronumeros
+            Return 0
         End Try
     End Function
 
@@ -117,7 +114,6 @@ Public Class DALUserPath
             cmd.Parameters.AddWithValue("@vendedorId", vendedorId)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
 
             dr = cmd.ExecuteReader()

@@ -26,7 +26,6 @@ Public Class DALVendedor
             cmd.Parameters.AddWithValue("@IdVendedor", IdVendedor)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
             dr = cmd.ExecuteReader()
 
@@ -79,7 +78,6 @@ Public Class DALVendedor
             cmd.Parameters.AddWithValue("@imei", imei)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
             dr = cmd.ExecuteReader()
 
@@ -128,7 +126,6 @@ Public Class DALVendedor
             cmd.Parameters.AddWithValue("@idSucursal", idSucursal)
             da.SelectCommand = cmd
             Dim dr As MySqlDataReader
-            Dim registronumeros As Long = 0
 
 
             dr = cmd.ExecuteReader()

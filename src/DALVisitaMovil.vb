@@ -15,7 +15,6 @@ Public Class DALVisitaMovil
             Dim dataAdapter As New MySqlDataAdapter
             Dim sql As String = ""
             Dim item
-            Dim BEObj As VisitaMovil
 
             sql = " SELECT * FROM tblvisitamovil " &
                 " where IdCodigo = " & idCodigo
@@ -50,9 +49,7 @@ Public Class DALVisitaMovil
             reader.Close()
             connection.dispose()
 
-            BEObj = item
-
-            Return BEObj
+            Return item
         Catch ex As Exception
             Return Nothing
         End Try
