@@ -10,7 +10,7 @@ Public Class DALCliente
         Try
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New Cliente
+            Dim BECliente As New Cliente
 
             _query = " SELECT idCliente, nombre, email, estado, idGrupoCliente,idSucursal FROM tblclientes where idCliente = @idCliente ;"
 
@@ -28,12 +28,12 @@ Public Class DALCliente
             If (dr.Read() = True) Then
                 ' Column 0 is read without a null check, so a found client always gets idCliente
                 ' set.
-                BEVentas.idCliente = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEVentas.nombre = dr.GetString(1)
-                If (Not dr.IsDBNull(2)) Then BEVentas.email = dr.GetString(2)
-                If (Not dr.IsDBNull(3)) Then BEVentas.estado = dr.GetInt32(3)
-                If (Not dr.IsDBNull(4)) Then BEVentas.idGrupoCliente = dr.GetString(4)
-                If (Not dr.IsDBNull(5)) Then BEVentas.idSucursal = dr.GetString(5)
+                BECliente.idCliente = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BECliente.nombre = dr.GetString(1)
+                If (Not dr.IsDBNull(2)) Then BECliente.email = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then BECliente.estado = dr.GetInt32(3)
+                If (Not dr.IsDBNull(4)) Then BECliente.idGrupoCliente = dr.GetString(4)
+                If (Not dr.IsDBNull(5)) Then BECliente.idSucursal = dr.GetString(5)
             Else
                 Return Nothing
             End If
@@ -41,7 +41,7 @@ Public Class DALCliente
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BECliente
 
         Catch ex As Exception
             Return Nothing

@@ -16,7 +16,7 @@ Public Class DALCobrador
             Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New List(Of CobradorWeb)
+            Dim BECobradores As New List(Of CobradorWeb)
 
             ' The parentheses do not limit DISTINCT to one column; MySQL applies it to the whole
             ' row. The collector id is aliased IdVendedor so it lands in CobradorWeb.IdVendedor.
@@ -42,13 +42,13 @@ Public Class DALCobrador
                 If (Not dr.IsDBNull(3)) Then Item.telefono = dr.GetString(3)
                 If (Not dr.IsDBNull(4)) Then Item.referencia = dr.GetString(4)
                 If (Not dr.IsDBNull(5)) Then Item.email = dr.GetString(5)
-                BEVentas.Add(Item)
+                BECobradores.Add(Item)
 
             End While
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BECobradores
 
         Catch ex As Exception
 
@@ -65,7 +65,7 @@ Public Class DALCobrador
             Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New List(Of CobradorWeb)
+            Dim BECobradores As New List(Of CobradorWeb)
 
             _query = " SELECT DISTINCT(co.IdVendedor) as IdVendedor,co.nombre,co.direccion,co.telefono,co.referencia,co.email FROM tblvendedores co where co.idSucursal=@idSucursal"
 
@@ -89,13 +89,13 @@ Public Class DALCobrador
                 If (Not dr.IsDBNull(3)) Then Item.telefono = dr.GetString(3)
                 If (Not dr.IsDBNull(4)) Then Item.referencia = dr.GetString(4)
                 If (Not dr.IsDBNull(5)) Then Item.email = dr.GetString(5)
-                BEVentas.Add(Item)
+                BECobradores.Add(Item)
 
             End While
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BECobradores
 
         Catch ex As Exception
 
@@ -112,7 +112,7 @@ Public Class DALCobrador
         Try
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New Cobrador
+            Dim BECobrador As New Cobrador
 
             _query = " SELECT a.IdCobrador as idCobrador,a.IdSucursal as idSucursal,c.nombre,a.IdGestion as idGestion,a.estado as estado,a.imei as imei FROM tblasignacioncartera a inner join tblcobradores c on c.idCobrador = a.idCobrador where a.imei = @imei"
 
@@ -127,14 +127,14 @@ Public Class DALCobrador
             dr = cmd.ExecuteReader()
 
             If (dr.Read() = True) Then
-                BEVentas.idCobrador = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEVentas.idSucursal = dr.GetString(1)
-                If (Not dr.IsDBNull(2)) Then BEVentas.nombre = dr.GetString(2)
+                BECobrador.idCobrador = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BECobrador.idSucursal = dr.GetString(1)
+                If (Not dr.IsDBNull(2)) Then BECobrador.nombre = dr.GetString(2)
                 ' idGestion and estado are read as 32-bit integers; wider column values would fail
                 ' the read and make the method return Nothing.
-                If (Not dr.IsDBNull(3)) Then BEVentas.idGestion = dr.GetInt32(3)
-                If (Not dr.IsDBNull(4)) Then BEVentas.estado = dr.GetInt32(4)
-                If (Not dr.IsDBNull(5)) Then BEVentas.imei = dr.GetString(5)
+                If (Not dr.IsDBNull(3)) Then BECobrador.idGestion = dr.GetInt32(3)
+                If (Not dr.IsDBNull(4)) Then BECobrador.estado = dr.GetInt32(4)
+                If (Not dr.IsDBNull(5)) Then BECobrador.imei = dr.GetString(5)
             Else
                 Return Nothing
             End If
@@ -142,7 +142,7 @@ Public Class DALCobrador
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BECobrador
 
         Catch ex As Exception
             Return Nothing
@@ -160,7 +160,7 @@ Public Class DALCobrador
         Try
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New Cobrador
+            Dim BECobrador As New Cobrador
 
             _query = " SELECT a.IdCobrador as idCobrador,a.IdSucursal as idSucursal,c.nombre,a.IdGestion as idGestion,a.estado as estado,a.imei as imei FROM tblasignacioncartera a inner join tblcobradores c on c.idCobrador = a.idCobrador where c.IdCobrador = @id"
 
@@ -175,12 +175,12 @@ Public Class DALCobrador
             dr = cmd.ExecuteReader()
 
             If (dr.Read() = True) Then
-                BEVentas.idCobrador = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEVentas.idSucursal = dr.GetString(1)
-                If (Not dr.IsDBNull(2)) Then BEVentas.nombre = dr.GetString(2)
-                If (Not dr.IsDBNull(3)) Then BEVentas.idGestion = dr.GetInt32(3)
-                If (Not dr.IsDBNull(4)) Then BEVentas.estado = dr.GetInt32(4)
-                If (Not dr.IsDBNull(5)) Then BEVentas.imei = dr.GetString(5)
+                BECobrador.idCobrador = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BECobrador.idSucursal = dr.GetString(1)
+                If (Not dr.IsDBNull(2)) Then BECobrador.nombre = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then BECobrador.idGestion = dr.GetInt32(3)
+                If (Not dr.IsDBNull(4)) Then BECobrador.estado = dr.GetInt32(4)
+                If (Not dr.IsDBNull(5)) Then BECobrador.imei = dr.GetString(5)
             Else
                 Return Nothing
             End If
@@ -188,7 +188,7 @@ Public Class DALCobrador
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BECobrador
 
         Catch ex As Exception
             Return Nothing

@@ -11,7 +11,7 @@ Public Class DALListaPrecio
             Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New List(Of ListaPrecio)
+            Dim BEListas As New List(Of ListaPrecio)
 
             ' SELECT * ties ordinals 0 to 2 to the table's column order, so adding or moving
             ' columns shifts the reads below.
@@ -33,13 +33,13 @@ Public Class DALListaPrecio
                 If (Not dr.IsDBNull(1)) Then Item.descripcion = dr.GetString(1)
                 If (Not dr.IsDBNull(2)) Then Item.estado = dr.GetInt32(2)
 
-                BEVentas.Add(Item)
+                BEListas.Add(Item)
             End While
             dr.Dispose()
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BEListas
 
         Catch ex As Exception
             Return Nothing

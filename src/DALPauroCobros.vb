@@ -56,25 +56,25 @@ Public Class DALPauroCobros
 
             While (dr.Read() = True)
 
-                Dim BEBanco As New PauroCobros
+                Dim BECobro As New PauroCobros
 
                 ' Ordinals follow the select list, so reordering columns there shifts every read
                 ' below. Column 0 is read without a null check.
-                BEBanco.idVenta = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEBanco.fechaVenta = dr.GetDateTime(1)
-                If (Not dr.IsDBNull(2)) Then BEBanco.montoVenta = dr.GetDouble(2)
-                If (Not dr.IsDBNull(3)) Then BEBanco.montoPagado = dr.GetDouble(3)
-                If (Not dr.IsDBNull(4)) Then BEBanco.montoSaldo = dr.GetDouble(4)
-                If (Not dr.IsDBNull(5)) Then BEBanco.montoDevuelto = dr.GetDouble(5)
-                If (Not dr.IsDBNull(6)) Then BEBanco.idVendedor = dr.GetString(6)
-                If (Not dr.IsDBNull(7)) Then BEBanco.nombreVendedor = dr.GetString(7)
-                If (Not dr.IsDBNull(8)) Then BEBanco.idCliente = dr.GetString(8)
-                If (Not dr.IsDBNull(9)) Then BEBanco.nombreCliente = dr.GetString(9)
-                If (Not dr.IsDBNull(10)) Then BEBanco.idGrupoCliente = dr.GetString(10)
-                If (Not dr.IsDBNull(11)) Then BEBanco.colegio = dr.GetString(11)
-                If (Not dr.IsDBNull(12)) Then BEBanco.idSucursal = dr.GetString(12)
+                BECobro.idVenta = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BECobro.fechaVenta = dr.GetDateTime(1)
+                If (Not dr.IsDBNull(2)) Then BECobro.montoVenta = dr.GetDouble(2)
+                If (Not dr.IsDBNull(3)) Then BECobro.montoPagado = dr.GetDouble(3)
+                If (Not dr.IsDBNull(4)) Then BECobro.montoSaldo = dr.GetDouble(4)
+                If (Not dr.IsDBNull(5)) Then BECobro.montoDevuelto = dr.GetDouble(5)
+                If (Not dr.IsDBNull(6)) Then BECobro.idVendedor = dr.GetString(6)
+                If (Not dr.IsDBNull(7)) Then BECobro.nombreVendedor = dr.GetString(7)
+                If (Not dr.IsDBNull(8)) Then BECobro.idCliente = dr.GetString(8)
+                If (Not dr.IsDBNull(9)) Then BECobro.nombreCliente = dr.GetString(9)
+                If (Not dr.IsDBNull(10)) Then BECobro.idGrupoCliente = dr.GetString(10)
+                If (Not dr.IsDBNull(11)) Then BECobro.colegio = dr.GetString(11)
+                If (Not dr.IsDBNull(12)) Then BECobro.idSucursal = dr.GetString(12)
 
-                lista.Add(BEBanco)
+                lista.Add(BECobro)
             End While
 
             dr.Dispose()

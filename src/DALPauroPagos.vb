@@ -44,17 +44,17 @@ Public Class DALPauroPagos
 
             While (dr.Read() = True)
 
-                Dim BEBanco As New PauroPagos
+                Dim BEPago As New PauroPagos
 
                 ' Ordinals match the select list order.
-                BEBanco.IdCobrador = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEBanco.Fecha = dr.GetDateTime(1)
-                If (Not dr.IsDBNull(2)) Then BEBanco.Descripcion = dr.GetString(2)
-                If (Not dr.IsDBNull(3)) Then BEBanco.IdCliente = dr.GetString(3)
-                If (Not dr.IsDBNull(4)) Then BEBanco.Cliente = dr.GetString(4)
-                If (Not dr.IsDBNull(5)) Then BEBanco.Monto = dr.GetDouble(5)
+                BEPago.IdCobrador = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BEPago.Fecha = dr.GetDateTime(1)
+                If (Not dr.IsDBNull(2)) Then BEPago.Descripcion = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then BEPago.IdCliente = dr.GetString(3)
+                If (Not dr.IsDBNull(4)) Then BEPago.Cliente = dr.GetString(4)
+                If (Not dr.IsDBNull(5)) Then BEPago.Monto = dr.GetDouble(5)
 
-                lista.Add(BEBanco)
+                lista.Add(BEPago)
             End While
 
             dr.Dispose()

@@ -29,11 +29,11 @@ Public Class DALUserPath
             Dim cmd As New MySqlCommand
             If BEObj.StatusType = Enumerator.StatusType.Insert Then
 
-                Dim updateCmd As String = String.Format(
+                Dim insertCmd As String = String.Format(
               sql, BEObj.idUsuarioImei, BEObj.latitud, BEObj.longitud, Format(BEObj.fecha, "yyyy/MM/dd HH:mm"))
 
                 cmd.Connection = cn.conexion
-                cmd.CommandText = updateCmd
+                cmd.CommandText = insertCmd
                 cmd.Parameters.AddWithValue("@latitud", BEObj.latitud)
                 cmd.Parameters.AddWithValue("@longitud", BEObj.longitud)
                 da.SelectCommand = cmd
@@ -120,15 +120,15 @@ Public Class DALUserPath
 
             While (dr.Read() = True)
 
-                Dim OrderMobile As New UserPath
+                Dim Item As New UserPath
 
-                OrderMobile.idUserPath = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then OrderMobile.idUsuarioImei = dr.GetInt32(1)
-                If (Not dr.IsDBNull(2)) Then OrderMobile.latitud = dr.GetString(2)
-                If (Not dr.IsDBNull(3)) Then OrderMobile.longitud = dr.GetString(3)
-                If (Not dr.IsDBNull(4)) Then OrderMobile.fecha = dr.GetDateTime(4)
+                Item.idUserPath = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then Item.idUsuarioImei = dr.GetInt32(1)
+                If (Not dr.IsDBNull(2)) Then Item.latitud = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then Item.longitud = dr.GetString(3)
+                If (Not dr.IsDBNull(4)) Then Item.fecha = dr.GetDateTime(4)
 
-                lista2.Add(OrderMobile)
+                lista2.Add(Item)
             End While
 
 

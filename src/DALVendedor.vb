@@ -15,7 +15,7 @@ Public Class DALVendedor
         Try
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New Vendedor
+            Dim BEVendedor As New Vendedor
 
             _query = " SELECT v.IdVendedor,v.nombre,v.direccion,v.telefono,v.referencia,v.email,a.idAlmacen,v.idSucursal FROM tblvendedores v inner join tblalmacenvendedor a on a.IdVendedor = v.IdVendedor where v.IdVendedor=@IdVendedor"
 
@@ -30,16 +30,16 @@ Public Class DALVendedor
             dr = cmd.ExecuteReader()
 
             If (dr.Read() = True) Then
-                BEVentas.idVendedor = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEVentas.nombre = dr.GetString(1)
-                If (Not dr.IsDBNull(2)) Then BEVentas.direccion = dr.GetString(2)
-                If (Not dr.IsDBNull(3)) Then BEVentas.telefono = dr.GetString(3)
-                If (Not dr.IsDBNull(4)) Then BEVentas.referencia = dr.GetString(4)
-                If (Not dr.IsDBNull(5)) Then BEVentas.email = dr.GetString(5)
+                BEVendedor.idVendedor = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BEVendedor.nombre = dr.GetString(1)
+                If (Not dr.IsDBNull(2)) Then BEVendedor.direccion = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then BEVendedor.telefono = dr.GetString(3)
+                If (Not dr.IsDBNull(4)) Then BEVendedor.referencia = dr.GetString(4)
+                If (Not dr.IsDBNull(5)) Then BEVendedor.email = dr.GetString(5)
                 ' Here idAlmacen comes from tblalmacenvendedor, while listAll reads
                 ' tblvendedores.idalmacen; the two can differ.
-                If (Not dr.IsDBNull(6)) Then BEVentas.idAlmacen = dr.GetString(6)
-                If (Not dr.IsDBNull(7)) Then BEVentas.idSucursal = dr.GetString(7)
+                If (Not dr.IsDBNull(6)) Then BEVendedor.idAlmacen = dr.GetString(6)
+                If (Not dr.IsDBNull(7)) Then BEVendedor.idSucursal = dr.GetString(7)
 
             Else
                 Return Nothing
@@ -48,7 +48,7 @@ Public Class DALVendedor
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BEVendedor
 
         Catch ex As Exception
             Return Nothing
@@ -67,7 +67,7 @@ Public Class DALVendedor
         Try
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New Vendedor
+            Dim BEVendedor As New Vendedor
 
             _query = " SELECT v.IdVendedor,v.nombre,v.direccion,v.telefono,v.referencia,v.email,a.idAlmacen,v.idSucursal FROM tblvendedores v inner join tblalmacenvendedor a on a.IdVendedor = v.IdVendedor where imei=@imei"
 
@@ -82,14 +82,14 @@ Public Class DALVendedor
             dr = cmd.ExecuteReader()
 
             If (dr.Read() = True) Then
-                BEVentas.idVendedor = dr.GetString(0)
-                If (Not dr.IsDBNull(1)) Then BEVentas.nombre = dr.GetString(1)
-                If (Not dr.IsDBNull(2)) Then BEVentas.direccion = dr.GetString(2)
-                If (Not dr.IsDBNull(3)) Then BEVentas.telefono = dr.GetString(3)
-                If (Not dr.IsDBNull(4)) Then BEVentas.referencia = dr.GetString(4)
-                If (Not dr.IsDBNull(5)) Then BEVentas.email = dr.GetString(5)
-                If (Not dr.IsDBNull(6)) Then BEVentas.idAlmacen = dr.GetString(6)
-                If (Not dr.IsDBNull(7)) Then BEVentas.idSucursal = dr.GetString(7)
+                BEVendedor.idVendedor = dr.GetString(0)
+                If (Not dr.IsDBNull(1)) Then BEVendedor.nombre = dr.GetString(1)
+                If (Not dr.IsDBNull(2)) Then BEVendedor.direccion = dr.GetString(2)
+                If (Not dr.IsDBNull(3)) Then BEVendedor.telefono = dr.GetString(3)
+                If (Not dr.IsDBNull(4)) Then BEVendedor.referencia = dr.GetString(4)
+                If (Not dr.IsDBNull(5)) Then BEVendedor.email = dr.GetString(5)
+                If (Not dr.IsDBNull(6)) Then BEVendedor.idAlmacen = dr.GetString(6)
+                If (Not dr.IsDBNull(7)) Then BEVendedor.idSucursal = dr.GetString(7)
             Else
                 Return Nothing
             End If
@@ -97,7 +97,7 @@ Public Class DALVendedor
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BEVendedor
 
         Catch ex As Exception
             Return Nothing
@@ -115,7 +115,7 @@ Public Class DALVendedor
             Dim cn As New Conection
             Dim da As New MySqlDataAdapter
             Dim _query As String
-            Dim BEVentas As New List(Of Vendedor)
+            Dim BEVendedores As New List(Of Vendedor)
 
             _query = " SELECT IdVendedor,nombre,direccion,telefono,referencia,email,idalmacen,idSucursal FROM tblvendedores where idSucursal=@idSucursal"
 
@@ -141,13 +141,13 @@ Public Class DALVendedor
                 If (Not dr.IsDBNull(5)) Then Item.email = dr.GetString(5)
                 If (Not dr.IsDBNull(6)) Then Item.idAlmacen = dr.GetString(6)
                 If (Not dr.IsDBNull(7)) Then Item.idSucursal = dr.GetString(7)
-                BEVentas.Add(Item)
+                BEVendedores.Add(Item)
 
             End While
             dr.Close()
             cn.dispose()
 
-            Return BEVentas
+            Return BEVendedores
 
         Catch ex As Exception
 
