@@ -5,7 +5,7 @@ Public Class CollectionTests
     End Function
 
     <Fact>
-    Sub K1_OpenCashSession()
+    Sub OpenCashSession()
         Dim s As New MCobrosPendientes With {.idCobrador = "K1", .apertura = New Date(2026, 5, 1, 8, 0, 0), .fecha = New Date(2026, 5, 1), .saldoInicial = 100.5,
             .StatusType = Enumerator.StatusType.NewItem}
         Call New DALMCobrosPendientes().Save(s)
@@ -16,7 +16,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K2_CloseCashSession()
+    Sub CloseCashSession()
         Dim id = AddSesion("K2")
         Dim s As New MCobrosPendientes With {.idRegistro = CStr(id), .cierre = New Date(2026, 5, 1, 18, 30, 0), .cobrado = 40.25, .saldoFinal = 140.75, .estado = 2,
             .StatusType = Enumerator.StatusType.UpdateItem}
@@ -26,7 +26,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K3_OpenSessionOfCollectorOrNothing()
+    Sub OpenSessionOfCollectorOrNothing()
         Dim id = AddSesion("K3")
         Db.Exec("INSERT INTO tblcobrospendientes (idCobrador, estado) VALUES ('K3', 2), ('K3X', 2)")
         Dim open = New DALMCobrosPendientes().SearchByCobrador("K3")
@@ -37,7 +37,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K4_SessionById()
+    Sub SessionById()
         Dim id = AddSesion("K4")
         Dim s = New DALMCobrosPendientes().SearchById(id)
         Assert.Equal("K4", s.idCobrador)
@@ -46,7 +46,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K5_RecordCollection()
+    Sub RecordCollection()
         Dim c As New CobrosPendientes With {.idRegistro = 50, .idCliente = "CL5", .fecha = New Date(2026, 5, 2, 10, 0, 0), .nroDoc = 7, .monto = 12.5, .idTipo = "1", .descripcion = "cuota",
             .latitud = "-17", .longitud = "-63", .StatusType = Enumerator.StatusType.NewItem}
         Call New DALCobrosPendientes().Save(c)
@@ -57,7 +57,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K6_CollectionsOfCollectorsBetweenDates()
+    Sub CollectionsOfCollectorsBetweenDates()
         Dim a = AddSesion("K6")
         Dim b = AddSesion("K6B")
         Db.Exec("INSERT INTO tbldetcobrospendientes (idRegistro, IdCliente, fecha, monto, detalle, estado) VALUES (@0, 'CL6', '2026-05-02 10:00', 12.5, 'cuota', 1), (@0, 'CL6', '2026-06-02', 1, 'tarde', 1), (@1, 'CL6B', '2026-05-02', 3, 'otro', 1)", a, b)
@@ -70,7 +70,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K7_CollectionsOfSession()
+    Sub CollectionsOfSession()
         Db.Exec("INSERT INTO tbldetcobrospendientes (idRegistro, IdCliente, monto) VALUES (70, 'CL7', 3), (71, 'CL7B', 4)")
         Dim c = Assert.Single(New DALCobrosPendientes().ListCobrosByIdRegistro(70))
         Assert.Equal("CL7", c.idCliente)
@@ -90,7 +90,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K8_SalesWithBalanceForCollector()
+    Sub SalesWithBalanceForCollector()
         AddCartera(8)
         Dim v = Assert.Single(New DALPauroCobros().ListPedidoFood("K8", 2026))
         Assert.Equal("800", v.idVenta)
@@ -100,7 +100,7 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K9_PaymentsOnCollectorsSales()
+    Sub PaymentsOnCollectorsSales()
         AddCartera(9)
         Db.Exec("INSERT INTO tblccctascobrar (idregistro, IdTipo, nrodoc, idcliente, estado) VALUES (90, '1', 900, 'CK9', 1)")
         Db.Exec("INSERT INTO tblcccobroctas (idcobro, IdCobrador, Fecha, Descripcion, estado) VALUES (91, 'K9', '2026-04-02', 'abono', 1), (92, 'K9', '2026-04-03', 'anulado', 0)")
@@ -112,14 +112,14 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
-    Sub K10_PaymentThroughProcedure()
+    Sub PaymentThroughProcedure()
         Dim pago As New PagoCliente With {.IdCodigo = "CL10", .Monto = 25.5, .IdUsuario = "U1", .IdVenta = 1000, .Descripcion = "abono", .Fecha = New Date(2026, 6, 1), .NroDoc = 3, .Numero = 4, .TipoPago = "EFECTIVO"}
         Call New DALPagoCliente().InsertPagoCliente(pago)
         Assert.Equal("CL10 1000 25.5 EFECTIVO 1", Db.Scalar("SELECT concat_ws(' ', IdCodigo, IdVenta, monto, TipoPago, estado) FROM tblpagoventa WHERE IdPago = @0", pago.IdPago))
     End Sub
 
     <Fact>
-    Sub K11_PaymentsOfSale()
+    Sub PaymentsOfSale()
         Db.Exec("INSERT INTO tblpagoventa (IdCodigo, IdVenta, NroDoc, Numero, fecha, monto, estado) VALUES ('CL11', 1100, 3, 4, '2026-06-01', 25.5, 1), ('CL11', 1101, 3, 4, '2026-06-01', 9, 1)")
         Dim dal As New DALPagoCliente
         Dim p = Assert.Single(dal.ListByIdPedido(1100))

@@ -11,7 +11,7 @@ Public Class CustomerTests
     End Function
 
     <Fact>
-    Sub C1_SaveWritesActiveCustomerAndWeekdayRow()
+    Sub SaveWritesActiveCustomerAndWeekdayRow()
         Dim c = NuevoCliente("C1")
         c.StatusType = Enumerator.StatusType.Insert
         Call New DALCLientes().Save(c)
@@ -23,7 +23,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C1_SaveWithOtherStatusWritesNothing()
+    Sub SaveWithOtherStatusWritesNothing()
         Dim c = NuevoCliente("C1N")
         c.StatusType = Enumerator.StatusType.Update
         Call New DALCLientes().Save(c)
@@ -31,7 +31,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C2_SaveWithOutPriceListWritesBasicColumns()
+    Sub SaveWithOutPriceListWritesBasicColumns()
         Dim c As New Clientes With {.IdCliente = "C2", .IdSucursal = "S1", .IdTipoCliente = "CLIENTE", .nombre = "Kiosco", .direccion = "Calle 3", .telefono = "71", .nit = "55",
             .StatusType = Enumerator.StatusType.Insert}
         Call New DALCLientes().SaveWithOutPriceList(c)
@@ -40,7 +40,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C3_SearchByNitFindsByIdOrGivesEmpty()
+    Sub SearchByNitFindsByIdOrGivesEmpty()
         AddCliente("C3")
         Dim dal As New DALCLientes
         Dim c = dal.searchByNit("C3")
@@ -50,12 +50,12 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C3_SearchByNitGivesNothingWhenServerRefuses()
+    Sub SearchByNitGivesNothingWhenServerRefuses()
         Db.WithServerDown(Sub() Assert.Null(New DALCLientes().searchByNit("C3")))
     End Sub
 
     <Fact>
-    Sub C4_ListAllActiveClientes()
+    Sub ListAllActiveClientes()
         AddCliente("C4")
         AddCliente("C4X")
         AddCliente("C4P", "PROVEEDOR")
@@ -66,7 +66,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C5_ListProveedores()
+    Sub ListProveedores()
         AddCliente("C5", "PROVEEDOR")
         AddCliente("C5C")
         Dim proveedores = New DALCLientes().listProveedores()
@@ -75,14 +75,14 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C6_UpdateClientePosicion()
+    Sub UpdateClientePosicion()
         AddCliente("C6")
         Call New DALCLientes().UpdateClientePosicion(New Clientes With {.IdCliente = "C6", .Latitud = "-16.5", .Longitud = "-68.1"})
         Assert.Equal("-16.5 -68.1", Db.Scalar("SELECT concat(latitud, ' ', longitud) FROM tblclientes WHERE IdCliente = 'C6'"))
     End Sub
 
     <Fact>
-    Sub C7_ListAllBySucursalWithPriceTable()
+    Sub ListAllBySucursalWithPriceTable()
         AddCliente("C7", sucursal:="S7")
         AddCliente("C7B", sucursal:="S7")
         Db.Exec("INSERT INTO tbltablapreciocliente VALUES ('C7', 4)")
@@ -94,7 +94,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C8_SaveWritesCustomerWithTipo()
+    Sub SaveWritesCustomerWithTipo()
         Dim c = NuevoCliente("C8")
         c.StatusType = ClientesDistribucion.Enumerator.StatusType.Add
         Call New DALCLientesDistribucion().Save(c)
@@ -105,7 +105,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C9_UpdateClientesThroughProcedure()
+    Sub UpdateClientesThroughProcedure()
         AddCliente("C9")
         Dim c = NuevoCliente("C9")
         c.nombre = "Renombrado"
@@ -114,7 +114,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C10_SaveWithOutPriceList()
+    Sub SaveWithOutPriceList()
         Dim c As New Clientes With {.IdCliente = "C10", .IdSucursal = "S1", .IdTipoCliente = "CLIENTE", .nombre = "Bazar", .nit = "10", .StatusType = Clientes.Enumerator.StatusType.Add}
         Call New DALCLientesDistribucion().SaveWithOutPriceList(c)
         Assert.Equal(CInt(Clientes.Enumerator.StatusType.Nothing), c.StatusType)
@@ -124,7 +124,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C11_SearchByNitOrNothing()
+    Sub SearchByNitOrNothing()
         AddCliente("C11")
         Dim dal As New DALCLientesDistribucion
         Assert.Equal("Cliente C11", dal.searchByNit("C11").nombre)
@@ -133,7 +133,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C12_ListAllAndListAllFilter()
+    Sub ListAllAndListAllFilter()
         AddCliente("C12", sucursal:="S12")
         AddCliente("C12B", sucursal:="S12B")
         Dim dal As New DALCLientesDistribucion
@@ -144,7 +144,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C13_ListClientesTrackingFilters()
+    Sub ListClientesTrackingFilters()
         AddCliente("C13", grupo:="GR13")
         AddCliente("C13B", grupo:="GR13B")
         Dim dal As New DALCLientesDistribucion
@@ -154,7 +154,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C14_GetByIdCliente()
+    Sub GetByIdCliente()
         AddCliente("C14")
         Dim c = New DALCLientesDistribucion().getByIdCliente("C14")
         Assert.Equal(5, c.IdNegocio)
@@ -162,7 +162,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C15_GetHistPedidosCountsDeliveredOrders()
+    Sub GetHistPedidosCountsDeliveredOrders()
         Db.Exec("INSERT INTO tblpedidosmobil (IdCliente, Estado, Monto, fecha) VALUES ('C15', 2, 20, now()), ('C15', 2, 10, now() - INTERVAL 1 DAY), ('C15', 2, 5, now() - INTERVAL 2 DAY), ('C15', 1, 7, now() - INTERVAL 1 DAY), ('C15', 2, 9, now() - INTERVAL 40 DAY)")
         Dim h = New DALCLientesDistribucion().getHistPedidos("30", "C15")
         Assert.Equal(3.0, h.TotalPedidos)
@@ -170,7 +170,7 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C16_ClienteSearchById()
+    Sub ClienteSearchById()
         AddCliente("C16")
         Dim c = New DALCliente().SearchById("C16")
         Assert.Equal("c@x.bo", c.email)
@@ -179,33 +179,33 @@ Public Class CustomerTests
     End Sub
 
     <Fact>
-    Sub C17_ClienteVentaByNit()
+    Sub ClienteVentaByNit()
         Db.Exec("INSERT INTO tblclientesfactura VALUES ('4455', 'Perez')")
         Assert.Equal("Perez", New DALCLienteVenta().searchByNit("4455").nombre)
         Db.AssertReleasesConnections(Sub() Assert.Null(New DALCLienteVenta().searchByNit("4455-missing")))
     End Sub
 
     <Fact>
-    Sub C18_ListCustomersByIds()
+    Sub ListCustomersByIds()
         Db.Exec("INSERT INTO tblclientefood (IdCliente, nombre, telefono1) VALUES (181, 'Eva', '1'), (182, 'Ivo', '2'), (183, 'Ola', '3')")
         Dim list = New DALCustomer().ListCustomers("181, '183'")
         Assert.Equal({"Eva", "Ola"}, list.Select(Function(c) c.nombre).OrderBy(Function(n) n))
     End Sub
 
     <Fact>
-    Sub C19_GrupoClienteListAll()
+    Sub GrupoClienteListAll()
         Db.Exec("INSERT INTO tblgrupoclientes VALUES ('GR19', 'Colegio')")
         Assert.Contains(New DALGrupoCliente().ListAll(), Function(g) g.IdGrupoCliente = "GR19" AndAlso g.descripcion = "Colegio")
     End Sub
 
     <Fact>
-    Sub C20_ProgramacionClienteListAll()
+    Sub ProgramacionClienteListAll()
         Db.Exec("INSERT INTO tblclientediames VALUES (3, 'C20')")
         Assert.Contains(New DALProgramacionCliente().ListAll(), Function(p) p.IdCliente = "C20" AndAlso p.IdRegistro = 3)
     End Sub
 
     <Fact>
-    Sub C21_GetVisitaMovilByCode()
+    Sub GetVisitaMovilByCode()
         Db.Exec("INSERT INTO tblvisitamovil (IdCodigo, Descripcion, IdGrupo, IdRuta, IdDia, Estado) VALUES (21, 'Ruta norte', 'GR1', 7, 2, 1)")
         Dim dal As New DALVisitaMovil
         Assert.Equal(7, dal.GetVisitaMovil(21).IdRuta)

@@ -6,7 +6,7 @@ Public Class FoodTests
     End Function
 
     <Fact>
-    Sub F1_F2_SaveAddThenServe()
+    Sub SaveAddThenServe()
         Dim dal As New DALPedidoFood
         Dim p As New PedidoFood With {.Nit = "321", .Nombre = "F1 cliente", .Descripcion = "para llevar", .Monto = 42.5D, .IdUsuario = "U1", .IdCliente = "CF1", .IdVendedor = "V-F1",
             .StatusType = Enumerator.StatusType.Add}
@@ -22,27 +22,27 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F3_OrderThroughProcedure()
+    Sub OrderThroughProcedure()
         Dim p As New PedidoFood With {.Nit = "555", .Nombre = "F3", .Descripcion = "mesa 1", .IdUsuario = "U1", .IdCliente = "CF3", .IdVendedor = "V-F3"}
         Call New DALPedidoFood().InsertPedidoFood(p)
         Assert.Equal("F3 555 V-F3 1 1", Db.Scalar("SELECT concat_ws(' ', Nombre, Nit, IdVendedor, Estado, IdTipo) FROM tblpedidofood WHERE IdPedido = @0", p.IdPedido))
     End Sub
 
     <Fact>
-    Sub F4_LineThroughProcedure()
+    Sub LineThroughProcedure()
         Call New DALPedidoFood().InsertDetPedidoFood(New detPedidoFood With {.IdPedido = 40, .IdProducto = "501", .Cantidad = 2D, .Precio = 7.5D, .Descripcion = "sopa"})
         Assert.Equal("501 15.00 CENTRAL sopa 1", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, IdSucursal, Descripcion, Estado) FROM tbldetpedidofood WHERE IdPedido = 40"))
     End Sub
 
     <Fact>
-    Sub F5_LineThroughCall()
+    Sub LineThroughCall()
         Call New DALPedidoFood().calldetpedidofood(50, 502, 3D, 4D, Nothing)
         Assert.Equal("502 12.00 CENTRAL  1", Db.Scalar("SELECT concat_ws(' ', IdProducto, SubTotal, IdSucursal, Descripcion, Estado) FROM tbldetpedidofood WHERE IdPedido = 50"))
         Db.WithServerDown(Sub() Assert.Throws(Of MySqlException)(Sub() Call New DALPedidoFood().calldetpedidofood(50, 502, 3D, 4D, Nothing)))
     End Sub
 
     <Fact>
-    Sub F6_F7_SearchByIdAndByIdList()
+    Sub SearchByIdAndByIdList()
         Dim open = AddPedidoFood("V-F6", 1)
         Dim served = AddPedidoFood("V-F6", 30)
         AddPedidoFood("V-F6", 1)
@@ -58,7 +58,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F8_F9_F10_OpenOrdersOfAllAndOfSellerAndMaxId()
+    Sub OpenOrdersOfAllAndOfSellerAndMaxId()
         Dim open = AddPedidoFood("V-F8", 1)
         Dim served = AddPedidoFood("V-F8", 30)
         Dim other = AddPedidoFood("V-F8B", 1)
@@ -72,7 +72,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F11_F12_F13_DetPedidoFood()
+    Sub DetPedidoFood()
         Dim dal As New DALDetPedidoFood
         Dim line As New detPedidoFood With {.IdPedido = 110, .IdProducto = "P11", .Descripcion = "jugo", .Cantidad = 2D, .Precio = 3D, .SubTotal = 6D, .StatusType = Enumerator.StatusType.Add}
         dal.Save(line)
@@ -93,7 +93,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F14_F15_ProductLocal()
+    Sub ProductLocal()
         Db.Exec("INSERT INTO tblcomandalocal VALUES ('COC', 'cocina-1')")
         Db.Exec("INSERT INTO tblproductoslocal VALUES ('PL14', 'S1', 'G1', 'COC', 'Pique', 55.5, 30, 14, @0), ('PL14B', 'S1', 'G1', NULL, 'Sin comanda', 5, 1, 14, NULL)", New Byte() {9})
         Dim dal As New DALProductLocal
@@ -106,7 +106,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F16_GrupoLocalActive()
+    Sub GrupoLocalActive()
         Db.Exec("INSERT INTO tblgrupolocal VALUES ('GL16', 'Bebidas', 1), ('GL16B', 'Viejo', 0)")
         Dim list = New DALGrupoLocal().ListAll()
         Assert.Contains(list, Function(g) g.IdGrupo = "GL16" AndAlso g.descripcion = "Bebidas")
@@ -114,7 +114,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F17_F18_F19_LocalInvoicesAndSales()
+    Sub LocalInvoicesAndSales()
         Db.Exec("INSERT INTO tblproductoslocal (IdProducto, descripcion, PrecioVenta) VALUES ('PF17', 'Api', 8)")
         Dim inJuly = CInt(Db.Scalar("INSERT INTO tblfacturaslocal (IdEmpresa, Nit, Nombre, NroAutorizacion, FechaEmision, TotalFactura, Estado, NroDoc) VALUES ('E1', '99', 'Perez', 7001, '2026-07-15 10:00', 24, 1, 17); SELECT LAST_INSERT_ID()"))
         Dim inMay = CInt(Db.Scalar("INSERT INTO tblfacturaslocal (IdEmpresa, FechaEmision, TotalFactura) VALUES ('E1', '2026-05-15 10:00', 8); SELECT LAST_INSERT_ID()"))
@@ -131,7 +131,7 @@ Public Class FoodTests
     End Sub
 
     <Fact>
-    Sub F20_LinesOfInvoice()
+    Sub LinesOfInvoice()
         Db.Exec("INSERT INTO tbldetfacturaslocal (IdFactura, IdEmpresa, IdProducto, Precio, Cantidad, SubTotal) VALUES (20, 'E1', 'PF20', 8, 2, 16), (20, 'E1', 'PF20B', 4, 1, 4), (21, 'E1', 'PF20', 8, 1, 8)")
         Dim lines = New DALDetFacturaLocal().ListAllByFactura(20)
         Assert.Equal({"PF20 16.00", "PF20B 4.00"}, lines.Select(Function(l) l.IdProducto & " " & l.SubTotal.ToString("0.00")))

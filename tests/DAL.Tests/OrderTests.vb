@@ -11,7 +11,7 @@ Public Class OrderTests
     End Function
 
     <Fact>
-    Sub M1_M2_M3_OrderMobileSaveSearchAndMaxId()
+    Sub OrderMobileSaveSearchAndMaxId()
         Dim dal As New DALOrderMobile
         Dim o = NuevaOrden()
         o.StatusType = Enumerator.StatusType.Create
@@ -37,7 +37,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M4_M5_M6_DrararenSaveSearchAndMaxId()
+    Sub DrararenSaveSearchAndMaxId()
         Dim dal As New DALPedidoMovilDrararen
         Dim o = NuevaOrden()
         o.StatusType = Enumerator.StatusType.NewItem
@@ -68,7 +68,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M7_M8_OrderLineSaveAndSearch()
+    Sub OrderLineSaveAndSearch()
         Dim line As New DetOrderMobile With {.IdPedido = 70, .IdProducto = "P7", .Cantidad = 2.5D, .Precio = 4.5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.NewRegister}
         Dim dal As New DALDetailOrderMobile
         dal.Save(line)
@@ -92,7 +92,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M9_PedidoMovilCreate()
+    Sub PedidoMovilCreate()
         Dim dal As New DALPedidoMovil
         Dim p As New PedidoMovil With {.IdAlmacen = "A9", .IdCliente = "CL'9", .IdVendedor = "V-M9", .IdSucursal = "S1", .Nit = "99", .nombre = "O'Brien", .fecha = New Date(2026, 7, 3, 8, 0, 0),
             .NroDoc = 5, .Monto = 80.5, .latitud = "-17.1", .longitud = "-63.1", .estado = 1, .IdFactura = 0, .IdDosificacion = 0, .tipo = 1, .Anticipo = 10, .Descuento = 1.5D,
@@ -103,7 +103,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M10_PedidoMovilDeliver()
+    Sub PedidoMovilDeliver()
         Dim id = AddPedido("V-M10", "CL10", 2, "2026-07-01", 100)
         Dim entrega As New PedidoMovil With {.IdPedido = id.ToString(), .Monto = 75.25, .Saldo = 0, .Descuento = 5.25D, .Entregado = New Date(2026, 7, 5, 16, 45, 0),
             .latitud = "-17.2", .longitud = "-63.2", .StatusType = Enumerator.StatusType.Update}
@@ -113,7 +113,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M11_SaveProcedureReturnsId()
+    Sub SaveProcedureReturnsId()
         Dim p As New PedidoMovil With {.Nit = "11", .nombre = "Ivo", .IdCliente = "CL11", .IdVendedor = "V-M11", .fecha = New Date(2026, 7, 6), .FecEnt = New Date(2026, 7, 7),
             .Descuento = 1D, .Anticipo = 2, .NroDoc = 3, .estado = 1, .tipo = 2, .IdTipoNota = "NC"}
         Call New DALPedidoMovil().SaveProcedure(p, New ParametroMobil With {.IdUsuario = "U11"})
@@ -121,7 +121,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M12_UpdateOnlyPedidoSetsInvoiceNumbers()
+    Sub UpdateOnlyPedidoSetsInvoiceNumbers()
         Dim id = AddPedido("V-M12", "CL12", 2, "2026-07-01", 0)
         Dim p As New PedidoMovil With {.IdPedidoServer = id.ToString(), .IdFactura = 120, .IdDosificacion = 12, .StatusType = Enumerator.StatusType.Update}
         Call New DALPedidoMovil().UpdateOnlyPedido(p)
@@ -130,7 +130,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M13_InsertFacturaThroughProcedure()
+    Sub InsertFacturaThroughProcedure()
         Dim id = AddPedido("V-M13", "CL13", 2, "2026-07-01", 0)
         Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, IdDosificacion, estado) VALUES ('U13', 'V-M13', 'IMEI-M13', 13, 1)")
         Dim p As New PedidoMovil With {.IdPedidoServer = id.ToString(), .IdFactura = 130, .ControlCode = "7A-3F"}
@@ -139,7 +139,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M14_ListPedidoMobilBySellersDatesAndEstados()
+    Sub ListPedidoMobilBySellersDatesAndEstados()
         Dim a = AddPedido("V-M14", "CL14", 1, "2026-07-10", 0)
         Dim b = AddPedido("V-M14", "CL14", 2, "2026-07-11", 0)
         AddPedido("V-M14", "CL14", 0, "2026-07-11", 0)
@@ -152,7 +152,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M15_ListPedidoMobilBySellersAndDates()
+    Sub ListPedidoMobilBySellersAndDates()
         AddPedido("V-M15", "CL15", 1, "2026-07-10", 0)
         AddPedido("V-M15", "CL15", 0, "2026-07-11", 0)
         AddPedido("V-M15", "CL15", 1, "2026-08-01", 0)
@@ -163,7 +163,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M16_ShippedOrdersOfShipmentBetweenDates()
+    Sub ShippedOrdersOfShipmentBetweenDates()
         Dim a = AddPedido("V-M16", "CL16", 32, "2026-07-10", 0, "E16")
         AddPedido("V-M16", "CL16", 2, "2026-07-10", 0, "E16")
         AddPedido("V-M16", "CL16", 32, "2026-09-10", 0, "E16")
@@ -174,7 +174,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M17_ShippedOrdersOfSeller()
+    Sub ShippedOrdersOfSeller()
         Dim a = AddPedido("V-M17", "CL17", 32, "2026-07-10", 0, "E17")
         AddPedido("V-M17", "CL17", 2, "2026-07-10", 0, "E17")
         Dim shipped = Assert.Single(New DALPedidoMovil().ListByUser("V-M17"))
@@ -183,7 +183,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M18_ShippedOrdersOfShipment()
+    Sub ShippedOrdersOfShipment()
         Dim a = AddPedido("V-M18", "CL18", 32, "2026-07-10", 0, "E18")
         AddPedido("V-M18", "CL18", 1, "2026-07-10", 0, "E18")
         Dim shipped = Assert.Single(New DALPedidoMovil().ListByUserTransportista("E18"))
@@ -192,7 +192,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M19_FiveOldestOrdersWithBalance()
+    Sub FiveOldestOrdersWithBalance()
         Dim ids = Enumerable.Range(1, 6).Select(Function(d) AddPedido("V-M19", "CL19", 2, "2026-06-0" & d, 10)).ToList()
         AddPedido("V-M19", "CL19", 2, "2026-05-01", 0)
         AddPedido("V-M19", "CL19", 1, "2026-05-01", 10)
@@ -200,7 +200,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M20_SaldosFiltradoByCustomerJoin()
+    Sub SaldosFiltradoByCustomerJoin()
         Db.Exec("INSERT INTO tblclientes (IdCliente, IdGrupoCliente) VALUES ('CL20', 'G20'), ('CL20B', 'G20B')")
         Dim a = AddPedido("V-M20", "CL20", 2, "2026-06-01", 10)
         AddPedido("V-M20", "CL20B", 2, "2026-06-01", 10)
@@ -208,7 +208,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M21_M22_OrderByIdAndLastOfCustomer()
+    Sub OrderByIdAndLastOfCustomer()
         AddPedido("V-M21", "CL21", 2, "2026-06-01", 0, tipo:=3)
         Dim last = AddPedido("V-M21", "CL21", 2, "2026-06-05", 0, tipo:=3)
         AddPedido("V-M21", "CL21", 2, "2026-06-09", 0, tipo:=4)
@@ -220,13 +220,13 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M23_PedidoMovilMaxId()
+    Sub PedidoMovilMaxId()
         AddPedido("V-M23", "CL23", 1, "2026-06-01", 0)
         Assert.Equal(CLng(Db.Scalar("SELECT max(IdPedido) FROM tblpedidosmobil")), New DALPedidoMovil().FindMaxId())
     End Sub
 
     <Fact>
-    Sub M24_M25_M26_M27_EnvioFood()
+    Sub EnvioFood()
         Dim dal As New DALEnvioFood
         Dim e As New EnvioFood With {.IdPedido = 24, .IdSucursal = "S1", .IdCliente = "CL24", .IdVendedor = "V-M24", .fecha = New Date(2026, 7, 8, 12, 0, 0), .pagar = 30D, .pagado = 50D,
             .devuelto = 20D, .Estado = 1, .StatusType = Enumerator.StatusType.NewRegister}
@@ -247,7 +247,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M28_M29_M30_ProformaSaveSearchAndMaxId()
+    Sub ProformaSaveSearchAndMaxId()
         Dim dal As New DALProformas
         Dim q As New Proformas With {.IdEmpresa = "E1", .IdCliente = "CL28", .IdVendedor = "V-M28", .IdSucursal = "S1", .NroDoc = 28, .Fecha = New Date(2026, 7, 9), .Valido = New Date(2026, 7, 19),
             .Descripcion = "cotizacion", .Descargo = "-", .Tc = 6.96D, .Monto = 120.5D, .IdAlmacen = "A1", .Anticipo = 20D, .Saldo = 100.5D, .IdUsuario = "U1", .StatusType = Enumerator.StatusType.Add}
@@ -269,7 +269,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M31_ProformaLine()
+    Sub ProformaLine()
         Dim line As New DetProformas With {.IdProforma = 31, .IdProducto = "P31", .Enviado = 2D, .Precio = 5D, .SubTotal = 10D, .StatusType = Enumerator.StatusType.New}
         Dim dal As New DALDetProformas
         dal.Save(line)
@@ -284,7 +284,7 @@ Public Class OrderTests
     End Sub
 
     <Fact>
-    Sub M32_StockAgainstActiveOrders()
+    Sub StockAgainstActiveOrders()
         Db.Exec("INSERT INTO tblproductos (IdProducto, descripcion) VALUES ('LIB-3201', 'Cuaderno')")
         Db.Exec("INSERT INTO tbltipoprecios VALUES ('LIB-3201', 1, 12)")
         Db.Exec("INSERT INTO tblinventarioeditorial (IdAlmacen, IdProducto, disponibilidad) VALUES ('A32', 'LIB-3201', 100)")

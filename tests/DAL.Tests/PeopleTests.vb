@@ -10,7 +10,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P1_VendedorById()
+    Sub VendedorById()
         AddVendedor("P1", "S1", "A1")
         Dim v = New DALVendedor().SearchByIdVendedor("P1")
         Assert.Equal("A1", v.idAlmacen)
@@ -19,7 +19,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P2_VendedorByImei()
+    Sub VendedorByImei()
         AddVendedor("P2", "S1", "A2", "IMEI-P2")
         Dim v = New DALVendedor().SearchById("IMEI-P2")
         Assert.Equal("P2", v.idVendedor)
@@ -28,14 +28,14 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P3_VendedoresOfBranch()
+    Sub VendedoresOfBranch()
         AddVendedor("P3", "S3", "A3")
         AddVendedor("P3B", "S3B", "A3")
         Assert.Equal("P3", Assert.Single(New DALVendedor().listAll("S3")).idVendedor)
     End Sub
 
     <Fact>
-    Sub P4_VendedorDistribucionThroughParameters()
+    Sub VendedorDistribucionThroughParameters()
         AddVendedor("P4", "S4", "A4")
         AddVendedor("P4B", "S4", "A4")
         Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, estado) VALUES ('U4', 'P4', 'IMEI-P4', 1)")
@@ -46,14 +46,14 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P5_VendedorDistribucionById()
+    Sub VendedorDistribucionById()
         AddVendedor("P5", "S5", "A5")
         Assert.Equal("S5", New DALVendedorDistribucion().SearchByIdVendedor("P5").idSucursal)
         Db.AssertReleasesConnections(Sub() Assert.Null(New DALVendedorDistribucion().SearchByIdVendedor("P5-missing")))
     End Sub
 
     <Fact>
-    Sub P6_VendedorDistribucionByImeiOrNothing()
+    Sub VendedorDistribucionByImeiOrNothing()
         AddVendedor("P6", "S6", "A6")
         Db.Exec("INSERT INTO tblparametromobil (IdUsuario, IdVendedor, Imei, estado) VALUES ('U6', 'P6', 'IMEI-P6', 1)")
         Dim dal As New DALVendedorDistribucion
@@ -62,7 +62,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P7_CobradoresWithCashSessions()
+    Sub CobradoresWithCashSessions()
         AddCobrador("P7", "S7", "IMEI-P7")
         AddCobrador("P7B", "S7", "IMEI-P7B")
         Db.Exec("INSERT INTO tblcobrospendientes (idCobrador, estado) VALUES ('P7', 1), ('P7', 0)")
@@ -72,13 +72,13 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P8_VendedoresAsCobradores()
+    Sub VendedoresAsCobradores()
         AddVendedor("P8", "S8", "A8")
         Assert.Equal("Vendedor P8", Assert.Single(New DALCobrador().listAllByVendedores("S8")).nombre)
     End Sub
 
     <Fact>
-    Sub P9_CobradorByImeiOrNothing()
+    Sub CobradorByImeiOrNothing()
         AddCobrador("P9", "S9", "IMEI-P9")
         Dim dal As New DALCobrador
         Dim c = dal.SearchById("IMEI-P9")
@@ -89,7 +89,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P10_CobradorById()
+    Sub CobradorById()
         AddCobrador("P10", "S9", "IMEI-P10")
         Dim c = New DALCobrador().SearchByIdCobrador("P10")
         Assert.Equal("IMEI-P10", c.imei)
@@ -98,20 +98,20 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P11_UserById()
+    Sub UserById()
         Db.Exec("INSERT INTO tblusuarios VALUES ('P11', 'S1', 'Ana', 'secreto', 'ADMIN', 1)")
         Assert.Equal("ADMIN", New DALUser().SearchById("P11").nivel)
         Db.AssertReleasesConnections(Sub() Assert.Null(New DALUser().SearchById("P11-missing")))
     End Sub
 
     <Fact>
-    Sub P12_AllUsers()
+    Sub AllUsers()
         Db.Exec("INSERT INTO tblusuarios VALUES ('P12', 'S1', 'Eva', 'x', 'VENTAS', 0)")
         Assert.Contains(New DALUser().listUsuarios(), Function(u) u.IdUsuario = "P12" AndAlso u.nombre = "Eva" AndAlso u.estado = 0)
     End Sub
 
     <Fact>
-    Sub P13_LoginOrNothingOnWrongPassword()
+    Sub LoginOrNothingOnWrongPassword()
         Db.Exec("INSERT INTO tblusuarios VALUES ('P13', 'S1', 'Ivo', 'secreto', 'ADMIN', 1)")
         Dim dal As New DALUser
         Assert.Equal("Ivo", dal.SearchByIdandPass("P13", "secreto").nombre)
@@ -120,7 +120,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P14_UserImeiByImei()
+    Sub UserImeiByImei()
         Db.Exec("INSERT INTO tblusuarioimei (IdRegistro, IdUsuario, imei, inicio, estado) VALUES ('R14', 'U14', 'IMEI-P14', '2026-01-02 08:00', 1)")
         Dim u = New DALUserImei().SearchById("IMEI-P14")
         Assert.Equal("U14", u.IdUsuario)
@@ -130,7 +130,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P15_UserPathSave()
+    Sub UserPathSave()
         Dim p As New UserPath With {.idUsuarioImei = 15, .latitud = "-17.15", .longitud = "-63.1", .fecha = New Date(2026, 3, 4, 11, 5, 37), .StatusType = Enumerator.StatusType.Insert}
         Call New DALUserPath().Save(p)
         Assert.Equal(CInt(Enumerator.StatusType.None), p.StatusType)
@@ -140,7 +140,7 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P16_UserPathOfSellerOldestFirst()
+    Sub UserPathOfSellerOldestFirst()
         AddVendedor("P16", "S1", "A1")
         Db.Exec("INSERT INTO tblusuarioimei (IdUsuarioImei, IdVendedor, imei) VALUES (160, 'P16', 'IMEI-P16')")
         Db.Exec("INSERT INTO tbluserpath (idUsuarioImei, latitud, longitud, fecha) VALUES (160, '-17.11', '-63', '2026-03-04 11:00'), (160, '-17.9', '-63', '2026-03-04 09:00'), (161, '-1', '-1', '2026-03-04 10:00')")
@@ -150,20 +150,20 @@ Public Class PeopleTests
     End Sub
 
     <Fact>
-    Sub P17_UserPathMaxId()
+    Sub UserPathMaxId()
         Db.Exec("INSERT INTO tbluserpath (idUsuarioImei) VALUES (17)")
         Assert.Equal(CLng(Db.Scalar("SELECT max(idUserPath) FROM tbluserpath")), New DALUserPath().FindMaxId())
     End Sub
 
     <Fact>
-    Sub P18_TransportistaById()
+    Sub TransportistaById()
         Db.Exec("INSERT INTO tbltransportistas VALUES ('P18', 'Trans SRL', 'Calle 7', '74', 'Terminal', 1)")
         Assert.Equal("Terminal", New DALTransportista().SearchById("P18").Referencia)
         Db.AssertReleasesConnections(Sub() Assert.Null(New DALTransportista().SearchById("P18-missing")))
     End Sub
 
     <Fact>
-    Sub P19_AllTransportistas()
+    Sub AllTransportistas()
         Db.Exec("INSERT INTO tbltransportistas VALUES ('P19', 'Carga SA', 'Calle 8', '75', 'Puerto', 1)")
         Assert.Contains(New DALTransportista().listAll(), Function(t) t.IdTransportista = "P19" AndAlso t.Nombre = "Carga SA")
     End Sub

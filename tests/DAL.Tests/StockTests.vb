@@ -6,7 +6,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S1_S2_S3_S4_Products()
+    Sub Products()
         AddProducto("S1", "AS1", 12)
         AddProducto("S1B", "AS1B", 3)
         AddProducto("S1X", "AS1", 5, estado:=0)
@@ -25,7 +25,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S5_PhotosOfActiveProducts()
+    Sub PhotosOfActiveProducts()
         AddProducto("S5", "AS5", 1, estado:=10)
         AddProducto("S5X", "AS5", 1, estado:=2)
         Db.Exec("INSERT INTO tblfotoproducto (IdProducto, Foto, Descripcion, Estado) VALUES ('S5', @0, 'portada', 1), ('S5X', @0, 'vieja', 1)", New Byte() {255})
@@ -35,7 +35,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S6_S7_StockOfWarehouses()
+    Sub StockOfWarehouses()
         Db.Exec("INSERT INTO tblalmacenes VALUES ('AS6', 'Central'), ('AS6B', 'Movil')")
         Db.Exec("INSERT INTO tblvendedores (IdVendedor) VALUES ('V-S6')")
         Db.Exec("INSERT INTO tblalmacenvendedor VALUES ('V-S6', 'AS6B')")
@@ -54,7 +54,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S8_S9_InventoryCountAndMaxId()
+    Sub InventoryCountAndMaxId()
         Dim dal As New DALInventarioMobil
         Dim inv As New InventarioMobil With {.IdAlmacen = "AS8", .Fecha = New Date(2026, 9, 1, 10, 0, 0), .NroDoc = 8, .Tipo = 1, .Descripcion = "conteo", .Estado = 1, .IdUsuario = "U1",
             .StatusType = Enumerator.StatusType.Add}
@@ -63,7 +63,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S10_InventoryLine()
+    Sub InventoryLine()
         Dim line As New DetInventarioMobil With {.IdRegistro = 10, .Pos1 = "A", .IdProducto = "S10", .Descripcion = "Libro", .Costo = 2D, .Cantidad = 3D, .Precio = 4D, .SubTotal = 12D,
             .Estado = 1, .Tipo = 1, .StatusType = Enumerator.StatusType.New}
         Call New DALDetInventarioMobil().Save(line)
@@ -80,21 +80,21 @@ Public Class StockTests
     End Function
 
     <Fact>
-    Sub S11_TransferThroughProcedure()
+    Sub TransferThroughProcedure()
         Dim t As New Traspaso With {.IdAlmacenOri = "AS11", .IdAlmacenDes = "AS11B", .Descripcion = "reposicion"}
         Call New DALTraspaso().InsertTraspasoEditorial(t, New Company With {.IdEmpresa = "E1"})
         Assert.Equal("AS11 AS11B reposicion DEMO E1 1", Db.Scalar("SELECT concat_ws(' ', IdAlmacenOri, IdAlmacenDes, Descripcion, IdUsuario, IdEmpresa, Estado) FROM tbltraspasoeditorial WHERE IdTraspaso = @0", t.IdTraspaso))
     End Sub
 
     <Fact>
-    Sub S12_TransferLineThroughProcedure()
+    Sub TransferLineThroughProcedure()
         Dim t As New Traspaso With {.IdTraspaso = 12, .IdAlmacenOri = "AS12", .IdAlmacenDes = "AS12B"}
         Call New DALDetTraspaso().InsertDetTraspasoEditorial(t, New DetailTraspaso With {.IdProducto = "S12", .Cantidad = 4}, New Company With {.IdEmpresa = "E1"})
         Assert.Equal("AS12 S12 4 AS12B E1 0", Db.Scalar("SELECT concat_ws(' ', IdAlmacenOri, IdProducto, Cantidad, IdAlmacenDes, IdEmpresa, Recibido) FROM tbldettraspasoeditorial WHERE IdTraspaso = 12"))
     End Sub
 
     <Fact>
-    Sub S13_S14_TransferLinesAndOpenTransfersIntoWarehouse()
+    Sub TransferLinesAndOpenTransfersIntoWarehouse()
         Dim id = AddTraspaso("AS13", "AS13B", "S13", 4, "S13B", 2)
         Dim closed = AddTraspaso("AS13", "AS13B")
         Db.Exec("UPDATE tbltraspasoeditorial SET Estado = 2 WHERE IdTraspaso = @0", closed)
@@ -105,7 +105,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S15_SaveConsolidatesTransfer()
+    Sub SaveConsolidatesTransfer()
         AddProducto("S15", "AS15", 10)
         AddProducto("S15", "AS15B", 1)
         AddProducto("S15B", "AS15", 6)
@@ -126,7 +126,7 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S16_PurchaseThroughProcedure()
+    Sub PurchaseThroughProcedure()
         Dim c As New Compras With {.IdEmpresa = "E1", .IdCliente = "PROV1", .IdSucursal = "S1", .Descripcion = "compra S16", .Tc = 6.96D, .MontoCompra = 150D, .IdUsuario = "U1",
             .IdTipoCompra = 1, .IdGestion = 2026, .IdAlmacen = "A1", .MontoPagado = 50D, .Estado = 1, .NroDoc = 16, .Doc = "F-16"}
         Call New DALCompra().Insert(c)
@@ -134,13 +134,13 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Sub S17_PurchaseLineThroughProcedure()
+    Sub PurchaseLineThroughProcedure()
         Call New DALDetCompra().Insert(New DetailCompras With {.IdCompra = 17, .IdProducto = "S17", .SubTotal = 30D, .Cantidad = 3D, .Precio = 12D, .Descripcion = "libro"})
         Assert.Equal("S17 30.00 3.00 12.00 libro", Db.Scalar("SELECT concat_ws(' ', IdProducto, Costo, Cantidad, Venta, Descripcion) FROM tbldetcompras WHERE IdCompra = 17"))
     End Sub
 
     <Fact>
-    Sub S18_S19_InvoiceRangeOfDevice()
+    Sub InvoiceRangeOfDevice()
         Dim id = CLng(Db.Scalar("INSERT INTO tbldosificaciones (IdEmpresa, IdSucursal, Descripcion, NroAutorizacion, NroInicial, NroActual, FechaLimite, Llave, Estado) " &
                                 "VALUES ('E1', 'S1', 'movil', 290401, 1, 10, '2026-12-31', 'k3y', 1); SELECT LAST_INSERT_ID()"))
         Db.Exec("INSERT INTO tblparametromobil (Imei, IdDosificacion, estado) VALUES ('IMEI-S18', @0, 1)", id)
